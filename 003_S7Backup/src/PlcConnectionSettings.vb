@@ -1,0 +1,202 @@
+Imports DotNetSiemensPLCToolBoxLibrary.Communication
+
+Public Class PlcConnectionSettings
+
+#Region "Inner Classes"
+
+    Private Class ConnectionTypeComboBoxItem
+        Public Property ConnectionTyp As LibNodaveConnectionTypes
+        Public Property Text As SeldaRio.Localization.LocalizedText
+        Public Overrides Function toString() As String
+            ' Reads the text on every call, so the item follows the current language.
+            Return Text.Text
+        End Function
+    End Class
+
+#End Region
+
+    Public Property SelectedSettings As PLCConnectionConfiguration
+        Get
+            Return Me._SelectedSettings
+        End Get
+        Set(value As PLCConnectionConfiguration)
+            ' Bindings must be cleared before the field changes, or the old object would keep
+            ' receiving edits made for the new one.
+            Me.Detach()
+            Me._SelectedSettings = value
+            Me.Attach()
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The getter also switches the row to absolute sizing; a height of 0 means hidden.
+    ''' </summary>
+    Public Property TimeoutVisible() As Boolean
+        Get
+            ' Richtige Zeilenhöhe des "Timeout"-Felds holen
+            Dim style As RowStyle = Me.TableLayoutPanel1.RowStyles(Me.TableLayoutPanel1.GetRow(Me.NumericUpDownTimeout))
+
+            ' Set row height to absolute (it gets automatic saves)
+            style.SizeType = SizeType.Absolute
+
+            ' Shorter code. If the row hieght is null, the NumericUpDown is invisible
+            Return (style.Height <> 0)
+        End Get
+        Set(ByVal value As Boolean)
+            If value Then
+                ' Get the correct row height of the "Timeout"-Cell
+                Dim style As RowStyle = Me.TableLayoutPanel1.RowStyles(Me.TableLayoutPanel1.GetRow(Me.NumericUpDownTimeout))
+
+                ' Set row height to absolute (it gets automatic saves)
+                style.SizeType = SizeType.Absolute
+                style.Height = 25
+
+                ' make the control visible
+                Me.NumericUpDownTimeout.Visible = True
+            Else
+                ' Get the correct row height of the "Timeout"-Cell
+                Dim style As RowStyle = Me.TableLayoutPanel1.RowStyles(Me.TableLayoutPanel1.GetRow(Me.NumericUpDownTimeout))
+
+                ' Set row height to absolute (it gets automatic saves)
+                style.SizeType = SizeType.Absolute
+                style.Height = 0
+
+                ' hide the control
+                Me.NumericUpDownTimeout.Visible = False
+            End If
+        End Set
+    End Property
+
+#Region "Private variables"
+
+    Private _SelectedSettings As PLCConnectionConfiguration
+
+#End Region
+
+#Region "Private Methods"
+
+    Private Sub Attach()
+        ' With no settings the control is disabled, so the combo box cannot raise a change that
+        ' would reach RefreshConnectionDetails with Nothing.
+        Me.Enabled = _SelectedSettings IsNot Nothing
+        Me.GroupBoxConnectionSettings.Visible = _SelectedSettings IsNot Nothing
+
+        ' Gesetzten connectiontype laden.
+        If _SelectedSettings IsNot Nothing Then
+            For Each item As ConnectionTypeComboBoxItem In Me.ComboBoxConnectinType.Items
+                If item.ConnectionTyp = _SelectedSettings.ConnectionType Then
+                    ' Setting SelectedIndex raises SelectedIndexChanged, which already runs
+                    ' RefreshConnectionDetails before the bindings below exist. If no item
+                    ' matches, the previous selection stays and its type is written into the
+                    ' settings.
+                    Me.ComboBoxConnectinType.SelectedIndex = Me.ComboBoxConnectinType.Items.IndexOf(item)
+                End If
+            Next
+
+            Me.TextBoxConnectionName.DataBindings.Add(New Binding("Text", _SelectedSettings, "ConnectionName", False, DataSourceUpdateMode.OnPropertyChanged))
+
+            Me.NumericUpDownCPURack.DataBindings.Add(New Binding("Value", _SelectedSettings, "CpuRack", False, DataSourceUpdateMode.OnPropertyChanged))
+            Me.NumericUpDownCPUSlot.DataBindings.Add(New Binding("Value", _SelectedSettings, "CpuSlot", False, DataSourceUpdateMode.OnPropertyChanged))
+            Me.NumericUpDownTimeout.DataBindings.Add(New Binding("Value", _SelectedSettings, "Timeout", True, DataSourceUpdateMode.OnPropertyChanged))
+
+            ' Runs again even when the index did not change, so the detail control always matches
+            ' the new settings object.
+            Me.RefreshConnectionDetails()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The combo box selection is not bound, so only these four bindings are removed.
+    ''' </summary>
+    Private Sub Detach()
+        ' Dieses detachen.
+        Me.TextBoxConnectionName.DataBindings.Clear()
+
+        Me.NumericUpDownCPURack.DataBindings.Clear()
+        Me.NumericUpDownCPUSlot.DataBindings.Clear()
+        Me.NumericUpDownTimeout.DataBindings.Clear()
+    End Sub
+
+    Private Sub InitView()
+        Me.Enabled = False
+        Me.GroupBoxConnectionSettings.Visible = False
+
+        ' Den Typ einfügen.
+        Me.ComboBoxConnectinType.Items.Add(New ConnectionTypeComboBoxItem With {.ConnectionTyp = LibNodaveConnectionTypes.ISO_over_TCP, .Text = Me.LtEthernet})
+        Me.ComboBoxConnectinType.Items.Add(New ConnectionTypeComboBoxItem With {.ConnectionTyp = LibNodaveConnectionTypes.MPI_über_Serial_Adapter, .Text = Me.LtMPI})
+    End Sub
+
+    Private Sub SetupTooltips()
+        Me.ToolTip.SetToolTip(Me.ComboBoxConnectinType, Me.TtConnectionType.ToString)
+        Me.ToolTip.SetToolTip(Me.TextBoxConnectionName, Me.TtConnectionName.ToString)
+        Me.ToolTip.SetToolTip(Me.NumericUpDownCPURack, Me.TtCpuRack.ToString)
+        Me.ToolTip.SetToolTip(Me.NumericUpDownCPUSlot, Me.TtCpuSlot.ToString)
+        Me.ToolTip.SetToolTip(Me.NumericUpDownTimeout, Me.TtTimeout.ToString)
+    End Sub
+
+    Private Sub RefreshConnectionDetails()
+        ' Ausgewählte Verbindungsart ermitteln
+        Dim selectedConntype = CType(Me.ComboBoxConnectinType.SelectedItem, ConnectionTypeComboBoxItem)
+        Dim libnodaveConnectionType = selectedConntype.ConnectionTyp
+
+        ' The settings object takes its connection type from the combo box, not the other way
+        ' round.
+        If _SelectedSettings.ConnectionType <> libnodaveConnectionType Then
+            _SelectedSettings.ConnectionType = libnodaveConnectionType
+        End If
+
+        ' Each refresh builds a fresh detail control bound to the current settings.
+        Me.GroupBoxConnectionSettings.Controls.Clear()
+        Dim connectionControl As Control
+
+        Select Case libnodaveConnectionType
+            Case LibNodaveConnectionTypes.ISO_over_TCP
+                connectionControl = New TcpSettingsControl With {.SelectedSettings = _SelectedSettings}
+
+            Case LibNodaveConnectionTypes.MPI_über_Serial_Adapter
+                connectionControl = New MpiSettingsControl With {.SelectedSettings = _SelectedSettings}
+
+            ' Connection types without their own editor show every property in a grid.
+            Case Else
+                Dim props As New PropertyGrid With {.SelectedObject = _SelectedSettings}
+                connectionControl = props
+
+        End Select
+        Me.GroupBoxConnectionSettings.Controls.Add(connectionControl)
+        connectionControl.Visible = True
+        connectionControl.Dock = DockStyle.Fill
+    End Sub
+
+#End Region
+
+#Region "Events"
+
+    Private Sub ComboBoxConnectinType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxConnectinType.SelectedIndexChanged
+        Me.RefreshConnectionDetails()
+    End Sub
+
+#End Region
+
+#Region "CTOR"
+
+    Public Sub New()
+
+        ' Dieser Aufruf ist für den Designer erforderlich.
+        InitializeComponent()
+
+        ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
+        Me.InitView()
+        Me.SetupTooltips()
+
+        ' Reapplies the current timeout row height after a culture change.
+        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, Sub(sender, e) Me.TimeoutVisible = Me.NumericUpDownTimeout.Visible
+        ' Items display their LocalizedText, so they must be redrawn to pick up the new language.
+        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, Sub(sender, e) Me.ComboBoxConnectinType.RefreshItems()
+        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, Sub(a, e) Me.SetupTooltips()
+    End Sub
+
+
+#End Region
+
+
+End Class

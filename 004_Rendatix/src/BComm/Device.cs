@@ -1,0 +1,11 @@
+namespace Rendatix.BComm
+{
+	/// <summary>
+	/// Separate enum in its own namespace with the same members as Rendatix.BCommLib.Device.
+	/// </summary>
+	public enum Device
+	{
+		Serial,
+		Network
+	}
+}

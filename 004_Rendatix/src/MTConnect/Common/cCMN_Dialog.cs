@@ -1,0 +1,534 @@
+namespace Rendatix.MtConnect.Common
+{
+    using Rendatix.MtConnect.FormDialog;
+    using System.Collections;
+    using System.Drawing;
+    using System.IO;
+
+    public partial class cCMN_Dialog
+    {
+        private System.Collections.Hashtable ErrorInfo;
+        private stDialogDefine[] DialogDefineTable;
+        private cCMN_CmnObjs CmnObjs;
+
+        public cCMN_Dialog(cCMN_CmnObjs CmnObjs)
+        {
+            // Each entry pairs one error id with its display number, symbol, per-language texts,
+            // one response per button in button order, the default button index and one color
+            // definition per language. Text and ColorDef are indexed by language, BtnResult by the
+            // clicked button.
+            stDialogDefine[] defineArray1 = new stDialogDefine[] { new stDialogDefine(eCMN_ErrorID.SystemInternal, 0, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "" }, new string[] { "" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Cancel }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.FileOpenErr, 0x3e8, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "ファイルアクセスエラー" }, new string[] { "中断" }), new stDialogText("", new string[] { "File access error." }, new string[] { "QUIT" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Fatal }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.PropNotFound, 0x3ea, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "コンフィグレーションファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Configuration file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.AlarmDefNotFound, 0x3eb, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "アラーム定義ファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Alarm definition file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.SettingFileNotFound, 0x3ec, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "設定ファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Setting file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.MntModeDelete, 0x3ef, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { " を削除します。", "よろしいですか？" }, new string[] { "OK", "キャンセル" }), new stDialogText("", new string[] { " Delete.", "Is it OK ?" }, new string[] { "OK", "CANCEL" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK, eCMN_ErrorResponse.Cancel }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.MntModeAlreadyExist, 0x3f0, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { " は既に登録されています。" }, new string[] { "OK" }), new stDialogText("", new string[] { " It is already registered." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.MonitorDataInputErr, 0x3f3, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "入力データエラー" }, new string[] { "OK" }), new stDialogText("", new string[] { "Input data error." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.DataFolderNotExist, 0x3f5, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "作業用フォルダがありません" }, new string[] { "OK" }), new stDialogText("", new string[] { "Working folder not exist." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.FolderCreateErr, 0x3f6, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "フォルダ作成エラー" }, new string[] { "中断" }), new stDialogText("", new string[] { "Folder creation error." }, new string[] { "QUIT" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.StopRunning, 0x3f7, eSymbol.Information, new stDialogText[] { new stDialogText("", new string[] { "実行を停止して下さい" }, new string[] { "OK" }), new stDialogText("", new string[] { "Please stop running." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.MultipleStartup, 0x2328, eSymbol.Error, new stDialogText[] { 
+                    new stDialogText("", new string[] { "既に起動されています。多重起動はできません。", "It has already been started.Multiple startup is not possible." }, new string[] { "中断" }), new stDialogText("", new string[] { "It has already been started.Multiple startup is not possible." }, new string[] { "QUIT" })
+                 }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Quit }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }) };
+            this.ErrorInfo = new Hashtable();
+            this.DialogDefineTable = defineArray1;
+            this.CmnObjs = CmnObjs;
+            this.ErrorInfo.Clear();
+            // Ids must be unique: Hashtable.Add throws on a duplicate key, so a repeated id makes
+            // construction fail.
+            foreach (stDialogDefine defineArray2 in this.DialogDefineTable)
+            {
+                this.ErrorInfo.Add(defineArray2.Id, defineArray2);
+            }
+        }
+
+        /// <summary>
+        /// Dispatches on OptMode and stores the chosen response back into err as well as returning
+        /// it. An OptMode not handled here leaves err.Responce unchanged and returns whatever it
+        /// already held.
+        /// </summary>
+        public eCMN_ErrorResponse ConfirmDialog(ref cCMN_Error err)
+        {
+            eCMN_ErrorOptMode optMode = err.OptMode;
+            if (optMode == eCMN_ErrorOptMode.NoOption)
+            {
+                err.Responce = this.ConfirmDialog(err.ID);
+            }
+            else if (optMode == eCMN_ErrorOptMode.PostOption)
+            {
+                err.Responce = this.ConfirmDialogPostOption(err.ID, err.OptStr);
+            }
+            else if (optMode == eCMN_ErrorOptMode.PreOption)
+            {
+                err.Responce = this.ConfirmDialogPreOption(err.ID, err.OptStr);
+            }
+            else if (optMode == eCMN_ErrorOptMode.MultiLineMsg)
+            {
+                err.Responce = this.ConfirmDialogMultiLineMsg(err.ID, err.MultiLineMsg);
+            }
+            else if (optMode == eCMN_ErrorOptMode.PostOptionWithMultiLine)
+            {
+                err.Responce = this.PostOptionWithMultiLine(err.ID, err.OptStr, err.MultiLineMsg);
+            }
+            return err.Responce;
+        }
+
+        public eCMN_ErrorResponse ConfirmDialog(eCMN_ErrorID id)
+        {
+            eCMN_ErrorResponse cancel = eCMN_ErrorResponse.None;
+            try
+            {
+                // Language is used directly as an index into Text, so every table entry must list
+                // its texts in the same language order; SystemInternal has only one text entry, so
+                // any language other than index 0 throws here and yields None.
+                int model = (int) this.CmnObjs.Language;
+                stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
+                string title = "";
+                // Title is the shared alarm caption, the number in brackets and the per-language
+                // title, e.g. caption + " [1000] " + "" for FileOpenErr.
+                title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString() + "] " + define.Text[model].Title;
+                cCMN_Dialog.eSymbol symbol = define.Symbol;
+                string symbolFileName = this.Symbol2PictFileName(define.Symbol);
+                string[] lines = define.Text[model].Lines;
+                string[] btnText = define.Text[model].BtnText;
+                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[model]);
+                cFormDialog dialog = new cFormDialog(descriptor);
+                dialog.ShowDialog();
+                // The form's Result is a button index. An index beyond the BtnResult entries
+                // leaves the response as None rather than throwing, so a dialog with more button
+                // captions than responses reports None for the extra buttons.
+                if (dialog.Result < define.BtnResult.Length)
+                {
+                    cancel = define.BtnResult[dialog.Result];
+                }
+            }
+            catch
+            {
+            }
+            return cancel;
+        }
+
+        public string Dialog2StringLog(cCMN_Error Err, bool inspect_result)
+        {
+            return this.Dialog2StringSub(Err, true, inspect_result, true);
+        }
+
+        public string Dialog2String(cCMN_Error Err)
+        {
+            return this.Dialog2StringSub(Err, false, false, false);
+        }
+
+        /// <summary>
+        /// Builds a one-line text from a definition. For logs the prefix marks an alarm
+        /// registration or a dialog response and language index 0 is forced; otherwise the current
+        /// language is used and no prefix is added.
+        /// </summary>
+        public string Dialog2StringSub(cCMN_Error Err, bool forLogmsg, bool inspect_result, bool langJPN)
+        {
+            string str = string.Empty;
+            stDialogDefine define = new stDialogDefine();
+            string str2 = string.Empty;
+            if (forLogmsg)
+            {
+                if (inspect_result)
+                {
+                    str2 = "アラーム登録:";
+                }
+                else
+                {
+                    str2 = "ダイアログ応答:";
+                }
+            }
+            int num2;
+            switch (Err.OptMode)
+            {
+                case eCMN_ErrorOptMode.NoOption:
+                    try
+                    {
+                        if (!langJPN)
+                        {
+                            num2 = (int) this.CmnObjs.Language;
+                        }
+                        else
+                        {
+                            num2 = 0;
+                        }
+                        define = (stDialogDefine) this.ErrorInfo[Err.ID];
+                        // A zero number suppresses both the prefix and the number, so
+                        // SystemInternal produces only its message lines.
+                        if (define.Number != 0)
+                        {
+                            // Number is padded to four digits, e.g. 1000 gives "ダイアログ応答:1000" in
+                            // log mode.
+                            str = str2 + define.Number.ToString("0000");
+                        }
+                        foreach (string str5 in define.Text[num2].Lines)
+                        {
+                            if (str5 != "")
+                            {
+                                str = str + "/" + str5;
+                            }
+                        }
+                    }
+                    catch
+                    {
+                    }
+                    break;
+
+                case eCMN_ErrorOptMode.PostOption:
+                    try
+                    {
+                        if (!langJPN)
+                        {
+                            num2 = (int) this.CmnObjs.Language;
+                        }
+                        else
+                        {
+                            num2 = 0;
+                        }
+                        define = (stDialogDefine) this.ErrorInfo[Err.ID];
+                        if (define.Number != 0)
+                        {
+                            str = str2 + define.Number.ToString("0000");
+                        }
+                        foreach (string str9 in define.Text[num2].Lines)
+                        {
+                            if (str9 != "")
+                            {
+                                str = str + "/" + str9;
+                            }
+                        }
+                    }
+                    catch
+                    {
+                    }
+                    // The option is appended even when the lookup above failed, so the result can
+                    // be just "/" plus the option.
+                    str = str + "/" + Err.OptStr;
+                    break;
+
+                case eCMN_ErrorOptMode.PreOption:
+                    try
+                    {
+                        if (!langJPN)
+                        {
+                            num2 = (int) this.CmnObjs.Language;
+                        }
+                        else
+                        {
+                            num2 = 0;
+                        }
+                        define = (stDialogDefine) this.ErrorInfo[Err.ID];
+                        if (define.Number != 0)
+                        {
+                            str = str2 + define.Number.ToString("0000") + "/" + Err.OptStr;
+                        }
+                        else
+                        {
+                            // With no number the option leads the text, since str is still empty
+                            // at this point and the prefix is not added.
+                            str = str + Err.OptStr;
+                        }
+                        foreach (string str5 in define.Text[num2].Lines)
+                        {
+                            if (str5 != "")
+                            {
+                                str = str + "/" + str5;
+                            }
+                        }
+                    }
+                    catch
+                    {
+                    }
+                    break;
+
+                case eCMN_ErrorOptMode.MultiLineMsg:
+                    // Free text lines are space separated and no definition or number is used, so
+                    // this mode never carries the log prefix.
+                    foreach (string str4 in Err.MultiLineMsg)
+                    {
+                        if (str4 != "")
+                        {
+                            str = str + " " + str4;
+                        }
+                    }
+                    break;
+
+                case eCMN_ErrorOptMode.PostOptionWithMultiLine:
+                    try
+                    {
+                        if (!langJPN)
+                        {
+                            num2 = (int) this.CmnObjs.Language;
+                        }
+                        else
+                        {
+                            num2 = 0;
+                        }
+                        define = (stDialogDefine) this.ErrorInfo[Err.ID];
+                        if (define.Number != 0)
+                        {
+                            str = str2 + define.Number.ToString("0000");
+                        }
+                        foreach (string str11 in define.Text[num2].Lines)
+                        {
+                            if (str11 != "")
+                            {
+                                str = str + "/" + str11;
+                            }
+                        }
+                        str = str + "/" + Err.OptStr;
+                        // The colon separates the defined text and option from the caller's free
+                        // lines, e.g. "1000/File access error./opt: a b".
+                        str = str + ":";
+                        foreach (string str10 in Err.MultiLineMsg)
+                        {
+                            if (str10 != "")
+                            {
+                                str = str + " " + str10;
+                            }
+                        }
+                    }
+                    catch
+                    {
+                    }
+                    break;
+            }
+            return str;
+        }
+
+        public string GetDialogString(eCMN_ErrorID ID)
+        {
+            string path = string.Empty;
+            int index = (int) this.CmnObjs.Language;
+            // No try block: an unknown id or a language index outside Text throws to the caller.
+            // Empty lines are kept, so they yield consecutive slashes.
+            stDialogDefine define = (stDialogDefine) this.ErrorInfo[ID];
+            path = define.Number.ToString("0000");
+            foreach (string str2 in define.Text[index].Lines)
+            {
+                path = path + "/" + str2;
+            }
+            return path;
+        }
+
+        public string GetDialogStringChar(eCMN_ErrorID ID)
+        {
+            string path = string.Empty;
+            int index = (int) this.CmnObjs.Language;
+            stDialogDefine define = (stDialogDefine) this.ErrorInfo[ID];
+            int num2 = 0;
+            foreach (string str2 in define.Text[index].Lines)
+            {
+                // Only the first line is added without a slash, so the result has no leading
+                // number and no leading separator.
+                if (num2++ <= 0)
+                {
+                    path = path + str2;
+                }
+                else
+                {
+                    path = path + "/" + str2;
+                }
+            }
+            return path;
+        }
+
+        public eCMN_ErrorResponse ConfirmDialogPreOption(eCMN_ErrorID id, string option)
+        {
+            eCMN_ErrorResponse cancel = eCMN_ErrorResponse.None;
+            try
+            {
+                int model = (int) this.CmnObjs.Language;
+                stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
+                string title = "";
+                // Unlike ConfirmDialog, this title pads the number to four digits, e.g. 1007 stays
+                // "1007" but 5 would show "0005".
+                title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString("0000") + "] " + define.Text[model].Title;
+                cCMN_Dialog.eSymbol symbol = define.Symbol;
+                string symbolFileName = this.Symbol2PictFileName(define.Symbol);
+                string[] lines = define.Text[model].Lines;
+                string[] btnText = define.Text[model].BtnText;
+                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[model]);
+                string[] textArray2 = descriptor.Lines;
+                // The option is prefixed to the first message line, e.g. option "Pump1" with line
+                // " Delete." shows "Pump1 Delete.". Entries intended for this mode begin their
+                // first line with a space for that reason. A definition with no lines throws and
+                // yields None.
+                textArray2[0] = option + textArray2[0];
+                cFormDialog dialog = new cFormDialog(descriptor);
+                dialog.ShowDialog();
+                if (dialog.Result < define.BtnResult.Length)
+                {
+                    cancel = define.BtnResult[dialog.Result];
+                }
+            }
+            catch
+            {
+            }
+            return cancel;
+        }
+
+        public eCMN_ErrorResponse ConfirmDialogNewLineOption(eCMN_ErrorID id, string option)
+        {
+            eCMN_ErrorResponse cancel = eCMN_ErrorResponse.None;
+            try
+            {
+                int model = (int) this.CmnObjs.Language;
+                stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
+                string title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString("0000") + "] " + define.Text[model].Title;
+                cCMN_Dialog.eSymbol symbol = define.Symbol;
+                string symbolFileName = this.Symbol2PictFileName(define.Symbol);
+                string[] lines = define.Text[model].Lines;
+                string[] btnText = define.Text[model].BtnText;
+                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[model]);
+                string[] textArray2 = descriptor.Lines;
+                // The option is appended in parentheses to the second line, so the definition must
+                // have at least two lines; with one line the index throws and the method returns
+                // None.
+                textArray2[1] = textArray2[1] + "(" + option + ")";
+                // LineCount is raised after the descriptor is built, so the form lays out one more
+                // line than the descriptor counted from the lines array.
+                descriptor.LineCount += 1;
+                cFormDialog dialog = new cFormDialog(descriptor);
+                dialog.ShowDialog();
+                if (dialog.Result < define.BtnResult.Length)
+                {
+                    cancel = define.BtnResult[dialog.Result];
+                }
+            }
+            catch
+            {
+            }
+            return cancel;
+        }
+
+        public eCMN_ErrorResponse ConfirmDialogMultiLineMsg(eCMN_ErrorID id, string[] msg)
+        {
+            eCMN_ErrorResponse cancel = eCMN_ErrorResponse.None;
+            try
+            {
+                int model = (int) this.CmnObjs.Language;
+                stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
+                string title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString() + "] " + define.Text[model].Title;
+                // Combined line array holds the table lines followed by the caller's lines; an
+                // empty msg leaves only the table lines, a null msg throws and the method returns
+                // None.
+                string[] strArray = new string[msg.Length + define.Text[model].Lines.Length];
+                int num2 = 0;
+                string[] strArray2 = define.Text[model].Lines;
+                for (int i = 0; i < strArray2.Length; i++)
+                {
+                    string str2 = strArray2[i];
+                    strArray[num2++] = str2;
+                }
+                strArray2 = msg;
+                for (int i = 0; i < strArray2.Length; i++)
+                {
+                    string str3 = strArray2[i];
+                    strArray[num2++] = str3;
+                }
+                cCMN_Dialog.eSymbol symbol = define.Symbol;
+                string symbolFileName = this.Symbol2PictFileName(define.Symbol);
+                string[] btnText = define.Text[model].BtnText;
+                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, strArray, btnText, define.DefaultBtn, define.ColorDef[model]);
+                cFormDialog dialog = new cFormDialog(descriptor);
+                dialog.ShowDialog();
+                if (dialog.Result < define.BtnResult.Length)
+                {
+                    cancel = define.BtnResult[dialog.Result];
+                }
+            }
+            catch
+            {
+            }
+            return cancel;
+        }
+
+        /// <summary>
+        /// Maps a symbol to an image file in the symbol folder. A symbol not listed returns an
+        /// empty path.
+        /// </summary>
+        private string Symbol2PictFileName(cCMN_Dialog.eSymbol sym)
+        {
+            string str = string.Empty;
+            switch (sym)
+            {
+                case cCMN_Dialog.eSymbol.NG:
+                    return Path.Combine(this.CmnObjs.AppInfo.PictSymFolder, "NG100x100.png");
+
+                case cCMN_Dialog.eSymbol.Information:
+                    return Path.Combine(this.CmnObjs.AppInfo.PictSymFolder, "Information.png");
+
+                case cCMN_Dialog.eSymbol.Warning:
+                    return Path.Combine(this.CmnObjs.AppInfo.PictSymFolder, "Warning.png");
+
+                case cCMN_Dialog.eSymbol.OK:
+                    return Path.Combine(this.CmnObjs.AppInfo.PictSymFolder, "OK100x100.png");
+
+                case cCMN_Dialog.eSymbol.Complete:
+                    return Path.Combine(this.CmnObjs.AppInfo.PictSymFolder, "Complete.png");
+
+                case cCMN_Dialog.eSymbol.Error:
+                    return Path.Combine(this.CmnObjs.AppInfo.PictSymFolder, "FatalError.png");
+            }
+            return str;
+        }
+
+        /// <summary>
+        /// Per-language text color definition; the table sets every entry with Enable false.
+        /// </summary>
+        public struct stColorDef
+        {
+            public bool Enable;
+            public int Pos;
+            public int Length;
+            public Color Color;
+            public stColorDef(bool Enable, int Pos, int Length, Color Color)
+            {
+                this.Enable = Enable;
+                this.Pos = Pos;
+                this.Length = Length;
+                this.Color = Color;
+            }
+        }
+
+        public struct stDialogDefine
+        {
+            public eCMN_ErrorID Id;
+            public int Number;
+            public cCMN_Dialog.eSymbol Symbol;
+            public cCMN_Dialog.stDialogText[] Text;
+            public eCMN_ErrorResponse[] BtnResult;
+            public int DefaultBtn;
+            public cCMN_Dialog.stColorDef[] ColorDef;
+            public stDialogDefine(eCMN_ErrorID Id, int Number, cCMN_Dialog.eSymbol Symbol, cCMN_Dialog.stDialogText[] Text, eCMN_ErrorResponse[] BtnResult, int DefaultBtn, cCMN_Dialog.stColorDef[] ColorDef)
+            {
+                this.Id = Id;
+                this.Number = Number;
+                this.Symbol = Symbol;
+                this.Text = Text;
+                this.BtnResult = BtnResult;
+                this.DefaultBtn = DefaultBtn;
+                this.ColorDef = ColorDef;
+            }
+        }
+
+        /// <summary>
+        /// One language's texts for a dialog: title, message lines and button captions, with
+        /// BtnText order matching BtnResult.
+        /// </summary>
+        public struct stDialogText
+        {
+            public string Title;
+            public string[] Lines;
+            public string[] BtnText;
+            public stDialogText(string Title, string[] Lines, string[] BtnText)
+            {
+                this.Title = Title;
+                this.Lines = Lines;
+                this.BtnText = BtnText;
+            }
+        }
+
+        public enum eSymbol
+        {
+            Complete,
+            Error,
+            Information,
+            Warning,
+            OK,
+            NG
+        }
+    }
+}
