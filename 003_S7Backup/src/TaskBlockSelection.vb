@@ -508,7 +508,10 @@ Public Class TaskBlockSelection
     ''' End Function and returns False, so it is hidden.
     ''' </summary>
     Private Function isFiltered(Block As S7Data) As Boolean
-        If TypeOf Block Is S7CodeBlockData Then
+        ' A data block is also a code block, so it is tested first.
+        If TypeOf Block Is S7DataBlockData Then
+            Return Me.DatablockCurrentDataToolStripMenuItem.Checked
+        ElseIf TypeOf Block Is S7CodeBlockData Then
             Dim CB As S7CodeBlockData = DirectCast(Block, S7CodeBlockData)
 
             Select Case CB.BlockType
@@ -526,8 +529,6 @@ Public Class TaskBlockSelection
                     Return Me.HardwareConfigurationToolStripMenuItem.Checked
             End Select
 
-        ElseIf TypeOf Block Is S7DataBlockData Then
-            Return Me.DatablockCurrentDataToolStripMenuItem.Checked
         ElseIf TypeOf Block Is S7HWBlockData Then
             Return Me.HardwareConfigurationToolStripMenuItem.Checked
         ElseIf TypeOf Block Is S7MarkerData Then

@@ -53,26 +53,26 @@ Public Class TaskVM
 
 
     Public Sub DoUploadAll()
-        ' The work is queued before the modal dialog opens, and ShowDialog blocks the UI until the
-        ' dialog watching the processor closes.
-        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.UploadAll())
+        ' The dialog watches the processor before the work is queued, and ShowDialog blocks the UI
+        ' until it closes at the end of the run.
         Dim d = New TaskStateDialog(_S7BackupEngine)
+        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.UploadAll())
         d.ShowDialog(Me.FindForm)
     End Sub
     Public Sub DoDownloadAll()
-        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.DownloadAll())
         Dim d = New TaskStateDialog(_S7BackupEngine)
+        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.DownloadAll())
         d.ShowDialog(Me.FindForm)
     End Sub
 
     Public Sub DoUpload(ByVal blocks As IEnumerable(Of S7Data))
-        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.Upload(blocks))
         Dim d = New TaskStateDialog(_S7BackupEngine)
+        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.Upload(blocks))
         d.ShowDialog(Me.FindForm)
     End Sub
     Public Sub DoDownload(ByVal blocks As IEnumerable(Of S7Data))
-        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.Download(blocks))
         Dim d = New TaskStateDialog(_S7BackupEngine)
+        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.Download(blocks))
         d.ShowDialog(Me.FindForm)
     End Sub
     Public Sub AbortTask()
@@ -115,10 +115,10 @@ Public Class TaskVM
     End Function
 
     Public Function isActive() As Boolean
-        ' No processor, or Standby, Done or Aborted, means idle; every other state counts as
+        ' No processor, or Idle, Completed or Aborted, means idle; every other state counts as
         ' running.
         If Me._S7BackupEngine Is Nothing Then Return False
-        If _S7BackupEngine.State = S7BackupProcessor.RunningState.Standby Or _S7BackupEngine.State = S7BackupProcessor.RunningState.Done Or _S7BackupEngine.State = S7BackupProcessor.RunningState.Aborted Then Return False
+        If _S7BackupEngine.State = S7BackupProcessor.RunningState.Idle Or _S7BackupEngine.State = S7BackupProcessor.RunningState.Completed Or _S7BackupEngine.State = S7BackupProcessor.RunningState.Aborted Then Return False
         Return True
     End Function
     Public Function isDirty() As Boolean
