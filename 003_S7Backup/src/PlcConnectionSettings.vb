@@ -97,7 +97,9 @@ Public Class PlcConnectionSettings
 
             Me.NumericUpDownCPURack.DataBindings.Add(New Binding("Value", _SelectedSettings, "CpuRack", False, DataSourceUpdateMode.OnPropertyChanged))
             Me.NumericUpDownCPUSlot.DataBindings.Add(New Binding("Value", _SelectedSettings, "CpuSlot", False, DataSourceUpdateMode.OnPropertyChanged))
-            Me.NumericUpDownTimeout.DataBindings.Add(New Binding("Value", _SelectedSettings, "Timeout", True, DataSourceUpdateMode.OnPropertyChanged))
+            ' Mono's Binding drops the constructor's formattingEnabled; set again, a Timeout that the
+            ' field cannot show is reported to BindingComplete instead of thrown.
+            Me.NumericUpDownTimeout.DataBindings.Add(New Binding("Value", _SelectedSettings, "Timeout", True, DataSourceUpdateMode.OnPropertyChanged) With {.FormattingEnabled = True})
 
             ' Runs again even when the index did not change, so the detail control always matches
             ' the new settings object.
