@@ -127,7 +127,8 @@ Public Class S7BackupFile
         ' False overwrites any existing file instead of appending to it.
         Microsoft.VisualBasic.FileIO.FileSystem.WriteAllText(filename, serializer.Serialize(Me, XmlRoot), False)
         ' This is only reached after a successful write. If the write throws, the
-        ' unsaved-changes state is kept.
+        ' unsaved-changes state and the old file name are kept.
+        Me.FileName = filename
         ResetIsDirty()
         GC.Collect()
     End Sub

@@ -346,10 +346,10 @@ Public Class S7BackupProcessor
                     ' finishes first. On abort, the blocks uploaded so far are still merged into
                     ' the backup before returning, and the Finally block still runs.
                     If CanAbort() Then
-                        ' Union keeps the blocks already in the file and adds only uploaded blocks
-                        ' not equal to one of them, so running a backup again does not list a
-                        ' block twice.
-                        _BackupFile.BackupData.Blocks = _BackupFile.BackupData.Blocks.Union(uploadedblocks).ToList()
+                        ' Union keeps the uploaded blocks and adds only the blocks of the file not
+                        ' equal to one of them, so running a backup again does not list a block
+                        ' twice and takes its new data.
+                        _BackupFile.BackupData.Blocks = uploadedblocks.Union(_BackupFile.BackupData.Blocks).ToList()
                         State = RunningState.Aborted
                         ProgressPercent = 100
                         Log.Debug("Backup Aborted")
@@ -381,7 +381,7 @@ Public Class S7BackupProcessor
             ' aborted upload keeps the previous values.
             _BackupFile.BackupData.BackupDate = Now()
             _BackupFile.BackupData.ConnectionSettings = PLCConnection.Configuration
-            _BackupFile.BackupData.Blocks = _BackupFile.BackupData.Blocks.Union(uploadedblocks).ToList()
+            _BackupFile.BackupData.Blocks = uploadedblocks.Union(_BackupFile.BackupData.Blocks).ToList()
             State = RunningState.Completed
             RaiseEvent ProcessingEnded(Me, EventArgs.Empty)
 

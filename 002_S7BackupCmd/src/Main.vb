@@ -261,11 +261,13 @@ Module Main
             ' configuration item.
             If Blockname.ToLower = "hw" Or Blockname.ToLower = "hardware" Then
                 List.Add(New S7HWBlockData())
+                Continue For
             End If
 
             ' Matches any entry that begins with m, whatever follows the m.
             If Blockname.ToLower.StartsWith("m") Then
                 List.Add(New S7MarkerData())
+                Continue For
             End If
 
             Dim B As New DotNetSiemensPLCToolBoxLibrary.DataTypes.PLCBlockName(Blockname)
