@@ -72,15 +72,16 @@ Public Class S7ReachablePLCScanner
     End Function
 
     Private Function IsReachable(ByVal host As String) As Boolean
-        Using client As New TcpClient
+        Using client As New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp) With {.Blocking = False}
             Try
-                Dim connecting = client.BeginConnect(host, Settings.Port, Nothing, Nothing)
-                If Not connecting.AsyncWaitHandle.WaitOne(Settings.CheckTimeout) Then Return False
-                client.EndConnect(connecting)
-                Return True
+                client.Connect(Net.IPAddress.Parse(host), Settings.Port)
+            Catch ex As SocketException When ex.SocketErrorCode = SocketError.WouldBlock OrElse ex.SocketErrorCode = SocketError.InProgress
             Catch ex As SocketException
                 Return False
             End Try
+            ' Writable within the timeout means connected; a refused connection shows as an error.
+            Return client.Poll(CInt(Settings.CheckTimeout.TotalMilliseconds * 1000), SelectMode.SelectWrite) AndAlso
+                Not client.Poll(0, SelectMode.SelectError)
         End Using
     End Function
 End Class
