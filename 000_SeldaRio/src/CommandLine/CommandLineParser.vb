@@ -57,6 +57,7 @@ Namespace CommandLine
 
         Public ReadOnly Property Name As String
         Public Property Aliases As String() = {}
+        ''' <summary>Arguments are optional; Parse throws when one that is not is missing.</summary>
         Public Property IsOptional As Boolean = True
         Public Property WasPresent As Boolean
 
