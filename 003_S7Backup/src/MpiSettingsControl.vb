@@ -85,6 +85,13 @@ Public Class MpiSettingsControl
         _SelectedSettings.BusSpeed = item.Speed
     End Sub
 
+    Private Sub ComboBoxParity_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxParity.SelectedIndexChanged
+        ' Mono's ComboBox raises no change event for SelectedItem, so its binding is written here.
+        For Each parityBinding As Binding In ComboBoxParity.DataBindings
+            parityBinding.WriteValue()
+        Next
+    End Sub
+
     Sub New()
 
         ' Dieser Aufruf ist für den Designer erforderlich.

@@ -538,9 +538,10 @@ Public Class TaskBlockSelection
     End Function
 
     ''' <summary>
-    ''' Any filter change rebuilds both lists, and this starts a new controller read.
+    ''' Any filter change rebuilds both lists, and this starts a new controller read. An item's Click
+    ''' comes once its check has flipped; the drop-down's item click comes before that.
     ''' </summary>
-    Private Sub ToolStripDropDownButton1_DropDownItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ToolStripDropDownButton1.DropDownItemClicked
+    Private Sub FilterToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OrganizationBlocksOBToolStripMenuItem.Click, FunctionBlocksFBToolStripMenuItem.Click, FunctionsFCToolStripMenuItem.Click, DatablocksDBToolStripMenuItem.Click, DatablockCurrentDataToolStripMenuItem.Click, HardwareConfigurationToolStripMenuItem.Click, MarkerToolStripMenuItem.Click
         RefreshOfflineList()
         RefreshOnlineList()
     End Sub

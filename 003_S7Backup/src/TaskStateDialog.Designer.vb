@@ -99,7 +99,7 @@ Partial Class TaskStateDialog
         '
         'TaskStateDialog
         '
-        Me.ClientSize = New System.Drawing.Size(380, 178)
+        Me.ClientSize = New System.Drawing.Size(380, 190)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.LabelBlock)
         Me.Controls.Add(Me.ProgressBar)

@@ -136,7 +136,7 @@ Public Class S7BackupWindowTests
             S7BackupBlockExporter.ExportToAwlFile(selection.SelectedOfflineBlocks, folder)
             Assert.Equal({"DB2.awl", "DB2.bin", "MB0-MB3.bin", "OB1.awl", "OB1.bin"}, folder.GetFiles.Select(Function(f) f.Name).OrderBy(Function(n) n, StringComparer.Ordinal))
             Assert.Equal(Convert.FromBase64String(task.GetOfflineBlocks.First.Data), File.ReadAllBytes(Path.Combine(folder.FullName, "OB1.bin")))
-            Assert.Contains("OB1", File.ReadAllText(Path.Combine(folder.FullName, "OB1.awl")))
+            Assert.StartsWith("ORGANIZATION_BLOCK OB 1", File.ReadAllText(Path.Combine(folder.FullName, "OB1.awl")))
         End Using
     End Sub
 End Class
