@@ -45,7 +45,7 @@ Public Class S7BackupWindowTests
     End Function
 
     <Fact>
-    Public Sub OpenArgumentShowsTheFilesBlocksInTheOfflineList()
+    Public Sub OpenArgumentShowsTheFilesBlocksAndDroppedFileOpens()
         Dim task = NewTask()
         task.S7BackupEngine.UploadAll()
         Dim name = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".s7bak")
@@ -58,6 +58,15 @@ Public Class S7BackupWindowTests
                 Assert.Equal("S7 Backup (" & name & ")", window.Text)
                 Assert.Empty(window.TaskControl.TaskBlockSelection.ListViewOnlineBlocks.Items)
                 Assert.Equal({"DB1", "DB2", "FB1", "FC1", "FC10", "FC2", "OB1", "SDB0", "SDB1", "SDB7", "MB0-MB255"}, Names(window.TaskControl.TaskBlockSelection.ListViewOfflineBlocks))
+
+                ' New empties the window; a file dropped on it opens again.
+                window.NewToolStripMenuItem.PerformClick()
+                Assert.Equal("S7 Backup", window.Text)
+                Assert.Empty(window.TaskControl.TaskBlockSelection.ListViewOfflineBlocks.Items)
+                Dim drop As New DragEventArgs(New DataObject(DataFormats.FileDrop, {name}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+                GetType(Form).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(window, {drop})
+                Assert.Equal("S7 Backup (" & name & ")", window.Text)
+                Assert.Equal(11, window.TaskControl.TaskBlockSelection.ListViewOfflineBlocks.Items.Count)
             End Using
         Finally
             mono_runtime_set_main_args(args.Length, args)
