@@ -309,7 +309,8 @@ namespace Rendatix.BComm
                                 // number still parses; a non-numeric value ends parsing with
                                 // ProtocolError.
                                 ResponsePacket.BinaryLength = long.Parse(AscEnc.GetString(ResponsePacket.bufBinLength));
-                                ResponsePacket.Step = cResponsePacket.eStep.WaitBinEnd;
+                                // An empty payload has no byte to count, so it goes on to the closing LF.
+                                ResponsePacket.Step = ResponsePacket.BinaryLength == 0 ? cResponsePacket.eStep.WaitLF2 : cResponsePacket.eStep.WaitBinEnd;
                                 ResponsePacket.BinStartPos = ResponsePacket.Pos + 1;
                             }
                             catch
