@@ -321,6 +321,7 @@ Public Class S7BackupProcessor
             RaiseEvent ProcessingStarted(Me, EventArgs.Empty)
             Exception = Nothing
             ProgressPercent = 0
+            ProcessedBytes = 0
             _ElapsedTime.Reset()
             _ElapsedTime.Start()
             'Connect to PLC
@@ -435,6 +436,7 @@ Public Class S7BackupProcessor
             RaiseEvent ProcessingStarted(Me, EventArgs.Empty)
             Exception = Nothing
             ProgressPercent = 0
+            ProcessedBytes = 0
             _ElapsedTime.Reset()
             _ElapsedTime.Start()
 

@@ -113,7 +113,7 @@ Namespace Forms
 
         Private Sub AddRows(nodes As TreeGridNodeCollection)
             For Each node In nodes
-                Dim row As New DataGridViewRow With {.Tag = node, .Height = RowHeight}
+                Dim row As New DataGridViewRow With {.Tag = node, .Height = Math.Max(RowHeight, Grid.Font.Height + 5)}
                 row.CreateCells(Grid)
                 row.Cells(0).Value = node.Text
                 For i = 0 To Math.Min(node.SubItems.Cells.Count, row.Cells.Count - 1) - 1
