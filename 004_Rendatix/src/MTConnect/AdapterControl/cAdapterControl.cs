@@ -41,7 +41,6 @@ namespace Rendatix.MtConnect.AdapterControl
         //＊＊＊＊＊ここから アダプタ定義オブジェクト＊＊＊＊＊
 
         //アダプタオブジェクトや変数の定義 DataItem を追加した場合下記に追記
-        private Adapter Adapter;
 
         private Event EvtAvail;
 
@@ -74,35 +73,5 @@ namespace Rendatix.MtConnect.AdapterControl
         private Event[] EvtPlcDregisterArray; // PLCのＤレジスター
 
         //＊＊＊＊＊ここまで アダプタ定義オブジェクト＊＊＊＊＊
-
-        //＊＊＊ここから　DataItemにNameを定義して、任意の値を取れるときは下のように定義しなければならない＊＊＊
-
-        //＊＊＊・・・・・ パート加工数名称は3種類あるので、構造体としてまとめる・・・・・・・＊＊＊
-        private struct stWkCounterPack // 加工数など
-        {
-            public string[] All { get; set; }
-
-            public string[] Target { get; set; }
-
-            public string[] Remain { get; set; }
-        }
-
-        //＊＊＊＊＊ここから　DataItemの名称定義＊＊＊＊＊
-        private cAdapterControl.stWkCounterPack[] EvtWkCounterNames;
-
-        /// <summary>
-        /// Each name array gives the DataItem names for the event or message array of the same
-        /// kind.
-        /// </summary>
-        private string[] EvtHistryNames;
-
-        private string[] EvtAlarmNames;
-
-        private string[] EvtMacroNames;
-
-        private string[] EvtPlcMrelayNames;
-
-        private string[] EvtPlcDregisterNames;
-        //＊＊＊＊＊ここまで　DataItemの名称定義＊＊＊＊＊
     }
 }

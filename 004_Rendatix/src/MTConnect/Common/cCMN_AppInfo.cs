@@ -28,7 +28,7 @@ namespace Rendatix.MtConnect.Common
             this.AppExecName = System.IO.Path.GetFileNameWithoutExtension(System.Windows.Forms.Application.ExecutablePath);
             this.AppExecFolder = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath);
             this.AgentExecFolder = System.IO.Path.Combine(AppExecFolder, "Agent");
-            this.PictSymFolder = System.IO.Path.Combine(AppExecFolder, @"Resources\Symbol");
+            this.PictSymFolder = System.IO.Path.Combine(AppExecFolder, "Resources", "Symbol");
             this.ImageFolder = System.IO.Path.Combine(AppExecFolder, "Resources\\Image");
             // Default install root. It must stay set before the Agent, Temp and settings paths
             // below, since they are combined from it.

@@ -1,7 +1,6 @@
 using System.IO;
 using Rendatix.MtConnect.Common;
 using Rendatix.MtConnect.Files;
-using Rendatix.MtConnect.Device;
 using Rendatix.MtConnect.AgentControl;
 using Rendatix.MtConnect.AdapterControl;
 
