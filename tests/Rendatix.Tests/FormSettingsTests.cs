@@ -33,13 +33,15 @@ public class FormSettingsTests
             }
             else if (ed != null)
             {
-                string[] v = Inputs.Dequeue();
+                string[] v = Inputs.Count > 0 ? Inputs.Dequeue() : null;
                 string[] names = { "Tbox_Id", "Tbox_NameOrIpAddress", "Tbox_IpPortNum" };
                 for (int i = 0; v != null && i < names.Length; i++)
                 {
                     if (v[i] != null) ed.Controls.Find(names[i], true)[0].Text = v[i];
                 }
-                ((Button)ed.Controls.Find(v == null ? "Btn_Cancel" : "Btn_Save", true)[0]).PerformClick();
+                // Clicked after this tick returns: the click may open a message dialog.
+                Button btn = (Button)ed.Controls.Find(v == null ? "Btn_Cancel" : "Btn_Save", true)[0];
+                ed.BeginInvoke((Action)btn.PerformClick);
             }
         };
         tmr.Start();
@@ -53,6 +55,8 @@ public class FormSettingsTests
         string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
         Directory.CreateDirectory(dir);
         CmnObjs.AppInfo.SetMtConnectFolder(dir);
+        // The test host runs from elsewhere: the dialog symbols are in this output folder.
+        CmnObjs.AppInfo.PictSymFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Resources", "Symbol");
         return CmnObjs;
     }
 
