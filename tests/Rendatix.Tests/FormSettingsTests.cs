@@ -10,121 +10,126 @@ using Rendatix.MtConnect.FormEditNcInfo;
 using Rendatix.MtConnect.FormSettings;
 using Xunit;
 
-public class FormSettingsTests
+namespace Rendatix.Tests
 {
-    // Inputs for each NC editor that opens, in turn: Id, address, port (null keeps the field),
-    // then Save; a null entry presses Cancel. Message dialogs get their first button.
-    readonly Queue<string[]> Inputs = new Queue<string[]>();
-    readonly List<string> Messages = new List<string>();
-
-    T Driven<T>(Func<T> run)
+    public class FormSettingsTests : IDisposable
     {
-        Timer tmr = new Timer { Interval = 200 };
-        tmr.Tick += (s, e) =>
+        readonly string Dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+        // Inputs for each NC editor that opens, in turn: Id, address, port (null keeps the field),
+        // then Save; a null entry presses Cancel. Message dialogs get their first button.
+        readonly Queue<string[]> Inputs = new Queue<string[]>();
+        readonly List<string> Messages = new List<string>();
+
+        T Driven<T>(Func<T> run)
         {
-            Form[] forms = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToArray();
-            cFormDialog dlg = forms.OfType<cFormDialog>().FirstOrDefault();
-            cFormEditNcInfo ed = forms.OfType<cFormEditNcInfo>().FirstOrDefault();
-            if (dlg != null)
+            Timer tmr = new Timer { Interval = 200 };
+            tmr.Tick += (s, e) =>
             {
-                Messages.Add(dlg.Text);
-                dlg.Result = 0;
-                dlg.Close();
-            }
-            else if (ed != null)
-            {
-                string[] v = Inputs.Count > 0 ? Inputs.Dequeue() : null;
-                string[] names = { "Tbox_Id", "Tbox_NameOrIpAddress", "Tbox_IpPortNum" };
-                for (int i = 0; v != null && i < names.Length; i++)
+                Form[] forms = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToArray();
+                cFormDialog dlg = forms.OfType<cFormDialog>().FirstOrDefault();
+                cFormEditNcInfo ed = forms.OfType<cFormEditNcInfo>().FirstOrDefault();
+                if (dlg != null)
                 {
-                    if (v[i] != null) ed.Controls.Find(names[i], true)[0].Text = v[i];
+                    Messages.Add(dlg.Text);
+                    dlg.Result = 0;
+                    dlg.Close();
                 }
-                // Clicked after this tick returns: the click may open a message dialog.
-                Button btn = (Button)ed.Controls.Find(v == null ? "Btn_Cancel" : "Btn_Save", true)[0];
-                ed.BeginInvoke((Action)btn.PerformClick);
-            }
-        };
-        tmr.Start();
-        try { return run(); }
-        finally { tmr.Dispose(); }
-    }
+                else if (ed != null)
+                {
+                    string[] v = Inputs.Count > 0 ? Inputs.Dequeue() : null;
+                    string[] names = { "Tbox_Id", "Tbox_NameOrIpAddress", "Tbox_IpPortNum" };
+                    for (int i = 0; v != null && i < names.Length; i++)
+                    {
+                        if (v[i] != null) ed.Controls.Find(names[i], true)[0].Text = v[i];
+                    }
+                    // Clicked after this tick returns: the click may open a message dialog.
+                    Button btn = (Button)ed.Controls.Find(v == null ? "Btn_Cancel" : "Btn_Save", true)[0];
+                    ed.BeginInvoke((Action)btn.PerformClick);
+                }
+            };
+            tmr.Start();
+            try { return run(); }
+            finally { tmr.Dispose(); }
+        }
 
-    static cCMN_CmnObjs NewCmnObjs()
-    {
-        cCMN_CmnObjs CmnObjs = new cCMN_CmnObjs();
-        string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-        Directory.CreateDirectory(dir);
-        CmnObjs.AppInfo.SetMtConnectFolder(dir);
-        // The test host runs from elsewhere: the dialog symbols are in this output folder.
-        CmnObjs.AppInfo.PictSymFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Resources", "Symbol");
-        return CmnObjs;
-    }
+        public void Dispose() => Directory.Delete(Dir, true);
 
-    static string[] Ids(cFILES_Settings s) =>
-        s.Items.NcInfoArrayList.Cast<cFILES_Settings.cNcInfo>().Select(n => n.Id).ToArray();
-
-    [Fact]
-    public void AddEditMoveDeleteAndSave()
-    {
-        cCMN_CmnObjs CmnObjs = NewCmnObjs();
-        cFormSettings form = new cFormSettings(CmnObjs);
-        Inputs.Enqueue(new[] { "NC1", "127.0.0.1", "10001" });
-        Inputs.Enqueue(new[] { "NC2", "127.0.0.1", "10002" });
-        Inputs.Enqueue(new[] { "NC3", "127.0.0.1", "10003" });
-        Inputs.Enqueue(new[] { null, "localhost", "10005" });
-        form.Controls.Find("Tbox_AdapterStartIpPortNum", true)[0].Text = "7000";
-        ((CheckedListBox)form.Controls.Find("Clbox_Macro", true)[0]).SetItemChecked(3, true);
-
-        bool saved = Driven(() =>
+        cCMN_CmnObjs NewCmnObjs()
         {
-            for (int i = 0; i < 3; i++) form.NcInfoEdit(eEditMode.Add, -1);
-            // Edit keeps the Id: the entry is not a duplicate of itself.
-            Assert.Equal(eEditResult.Complete, form.NcInfoEdit(eEditMode.Edit, 0));
-            form.NcInfoMove(2, -1);
-            form.NcInfoDelete(2);
-            return form.SaveSettings();
-        });
+            cCMN_CmnObjs CmnObjs = new cCMN_CmnObjs();
+            Directory.CreateDirectory(Dir);
+            CmnObjs.AppInfo.SetMtConnectFolder(Dir);
+            // The test host runs from elsewhere: the dialog symbols are in this output folder.
+            CmnObjs.AppInfo.PictSymFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Resources", "Symbol");
+            return CmnObjs;
+        }
 
-        Assert.True(saved);
-        Assert.Single(Messages);
-        cFILES_Settings file = new cFILES_Settings();
-        Assert.True(file.Load(CmnObjs.AppInfo.FILES_Settings_FN));
-        Assert.Equal(new[] { "NC1", "NC3" }, Ids(file));
-        cFILES_Settings.cNcInfo nc1 = (cFILES_Settings.cNcInfo)file.Items.NcInfoArrayList[0];
-        Assert.Equal("localhost", nc1.NameOrIpAddress);
-        Assert.Equal(10005, nc1.IpPortNum);
-        Assert.Equal(7000, file.Items.System.AdapterStartIpPortNum);
-        Assert.True(file.Items.MacroList[3]);
-    }
+        static string[] Ids(cFILES_Settings s) =>
+            s.Items.NcInfoArrayList.Cast<cFILES_Settings.cNcInfo>().Select(n => n.Id).ToArray();
 
-    [Fact]
-    public void AddRefusesAnExistingId()
-    {
-        cCMN_CmnObjs CmnObjs = NewCmnObjs();
-        CmnObjs.FILES_Settings.Items.NcInfoArrayList.Add(new cFILES_Settings.cNcInfo { Id = "NC1", NameOrIpAddress = "a" });
-        cFormSettings form = new cFormSettings(CmnObjs);
-        Inputs.Enqueue(new[] { "NC1", "b", "10001" });
-        Inputs.Enqueue(null);
+        [Fact]
+        public void AddEditMoveDeleteAndSave()
+        {
+            cCMN_CmnObjs CmnObjs = NewCmnObjs();
+            cFormSettings form = new cFormSettings(CmnObjs);
+            Inputs.Enqueue(new[] { "NC1", "127.0.0.1", "10001" });
+            Inputs.Enqueue(new[] { "NC2", "127.0.0.1", "10002" });
+            Inputs.Enqueue(new[] { "NC3", "127.0.0.1", "10003" });
+            Inputs.Enqueue(new[] { null, "localhost", "10005" });
+            form.Controls.Find("Tbox_AdapterStartIpPortNum", true)[0].Text = "7000";
+            ((CheckedListBox)form.Controls.Find("Clbox_Macro", true)[0]).SetItemChecked(3, true);
 
-        Assert.Equal(eEditResult.Quit, Driven(() => form.NcInfoEdit(eEditMode.Add, -1)));
+            bool saved = Driven(() =>
+            {
+                for (int i = 0; i < 3; i++) form.NcInfoEdit(eEditMode.Add, -1);
+                // Edit keeps the Id: the entry is not a duplicate of itself.
+                Assert.Equal(eEditResult.Complete, form.NcInfoEdit(eEditMode.Edit, 0));
+                form.NcInfoMove(2, -1);
+                form.NcInfoDelete(2);
+                return form.SaveSettings();
+            });
 
-        Assert.Contains("[1008]", Assert.Single(Messages));
-        Assert.True(form.SaveSettings());
-        cFILES_Settings file = new cFILES_Settings();
-        Assert.True(file.Load(CmnObjs.AppInfo.FILES_Settings_FN));
-        Assert.Equal(new[] { "NC1" }, Ids(file));
-    }
+            Assert.True(saved);
+            Assert.Single(Messages);
+            cFILES_Settings file = new cFILES_Settings();
+            Assert.True(file.Load(CmnObjs.AppInfo.FILES_Settings_FN));
+            Assert.Equal(new[] { "NC1", "NC3" }, Ids(file));
+            cFILES_Settings.cNcInfo nc1 = (cFILES_Settings.cNcInfo)file.Items.NcInfoArrayList[0];
+            Assert.Equal("localhost", nc1.NameOrIpAddress);
+            Assert.Equal(10005, nc1.IpPortNum);
+            Assert.Equal(7000, file.Items.System.AdapterStartIpPortNum);
+            Assert.True(file.Items.MacroList[3]);
+        }
 
-    [Fact]
-    public void SaveRefusesABadPort()
-    {
-        cCMN_CmnObjs CmnObjs = NewCmnObjs();
-        cFormSettings form = new cFormSettings(CmnObjs);
-        form.Controls.Find("Tbox_AgentStartIpPortNum", true)[0].Text = "0";
+        [Fact]
+        public void AddRefusesAnExistingId()
+        {
+            cCMN_CmnObjs CmnObjs = NewCmnObjs();
+            CmnObjs.FILES_Settings.Items.NcInfoArrayList.Add(new cFILES_Settings.cNcInfo { Id = "NC1", NameOrIpAddress = "a" });
+            cFormSettings form = new cFormSettings(CmnObjs);
+            Inputs.Enqueue(new[] { "NC1", "b", "10001" });
+            Inputs.Enqueue(null);
 
-        Assert.False(Driven(() => form.SaveSettings()));
+            Assert.Equal(eEditResult.Quit, Driven(() => form.NcInfoEdit(eEditMode.Add, -1)));
 
-        Assert.Contains("[1011]", Assert.Single(Messages));
-        Assert.False(File.Exists(CmnObjs.AppInfo.FILES_Settings_FN));
+            Assert.Contains("[1008]", Assert.Single(Messages));
+            Assert.True(form.SaveSettings());
+            cFILES_Settings file = new cFILES_Settings();
+            Assert.True(file.Load(CmnObjs.AppInfo.FILES_Settings_FN));
+            Assert.Equal(new[] { "NC1" }, Ids(file));
+        }
+
+        [Fact]
+        public void SaveRefusesABadPort()
+        {
+            cCMN_CmnObjs CmnObjs = NewCmnObjs();
+            cFormSettings form = new cFormSettings(CmnObjs);
+            form.Controls.Find("Tbox_AgentStartIpPortNum", true)[0].Text = "0";
+
+            Assert.False(Driven(() => form.SaveSettings()));
+
+            Assert.Contains("[1011]", Assert.Single(Messages));
+            Assert.False(File.Exists(CmnObjs.AppInfo.FILES_Settings_FN));
+        }
     }
 }

@@ -84,7 +84,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.GrpBox_NcList.Size = new System.Drawing.Size(736, 222);
             this.GrpBox_NcList.TabIndex = 0;
             this.GrpBox_NcList.TabStop = false;
-            this.GrpBox_NcList.Text = "NC一覧";
+            this.GrpBox_NcList.Text = "NC list";
             // 
             // LV_NcInfo
             // 
@@ -106,27 +106,27 @@ namespace Rendatix.MtConnect.FormSettings
             // 
             // columnHeader1
             // 
-            this.columnHeader1.Text = "ID";
+            this.columnHeader1.Text = "Id";
             this.columnHeader1.Width = 140;
             // 
             // columnHeader2
             // 
-            this.columnHeader2.Text = "有効";
+            this.columnHeader2.Text = "Enable";
             this.columnHeader2.Width = 50;
             // 
             // columnHeader3
             // 
-            this.columnHeader3.Text = "名前/IPアドレス";
+            this.columnHeader3.Text = "Name or IP address";
             this.columnHeader3.Width = 200;
             // 
             // columnHeader4
             // 
-            this.columnHeader4.Text = "ポート番号";
+            this.columnHeader4.Text = "Port number";
             this.columnHeader4.Width = 90;
             // 
             // columnHeader5
             // 
-            this.columnHeader5.Text = "CNCシリーズ";
+            this.columnHeader5.Text = "CNC series";
             this.columnHeader5.Width = 100;
             // 
             // Btn_Add
@@ -135,7 +135,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Btn_Add.Name = "Btn_Add";
             this.Btn_Add.Size = new System.Drawing.Size(106, 26);
             this.Btn_Add.TabIndex = 1;
-            this.Btn_Add.Text = "新規追加";
+            this.Btn_Add.Text = "Add";
             this.Btn_Add.UseVisualStyleBackColor = true;
             this.Btn_Add.Click += new System.EventHandler(this.Btn_Add_Click);
             // 
@@ -145,7 +145,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Btn_AddCopy.Name = "Btn_AddCopy";
             this.Btn_AddCopy.Size = new System.Drawing.Size(106, 26);
             this.Btn_AddCopy.TabIndex = 2;
-            this.Btn_AddCopy.Text = "コピー追加";
+            this.Btn_AddCopy.Text = "Add copy";
             this.Btn_AddCopy.UseVisualStyleBackColor = true;
             this.Btn_AddCopy.Click += new System.EventHandler(this.Btn_AddCopy_Click);
             // 
@@ -155,7 +155,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Btn_Edit.Name = "Btn_Edit";
             this.Btn_Edit.Size = new System.Drawing.Size(106, 26);
             this.Btn_Edit.TabIndex = 3;
-            this.Btn_Edit.Text = "編集";
+            this.Btn_Edit.Text = "Edit";
             this.Btn_Edit.UseVisualStyleBackColor = true;
             this.Btn_Edit.Click += new System.EventHandler(this.Btn_Edit_Click);
             // 
@@ -165,7 +165,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Btn_Delete.Name = "Btn_Delete";
             this.Btn_Delete.Size = new System.Drawing.Size(106, 26);
             this.Btn_Delete.TabIndex = 4;
-            this.Btn_Delete.Text = "削除";
+            this.Btn_Delete.Text = "Delete";
             this.Btn_Delete.UseVisualStyleBackColor = true;
             this.Btn_Delete.Click += new System.EventHandler(this.Btn_Delete_Click);
             // 
@@ -175,7 +175,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Btn_Up.Name = "Btn_Up";
             this.Btn_Up.Size = new System.Drawing.Size(106, 26);
             this.Btn_Up.TabIndex = 5;
-            this.Btn_Up.Text = "上へ";
+            this.Btn_Up.Text = "Up";
             this.Btn_Up.UseVisualStyleBackColor = true;
             this.Btn_Up.Click += new System.EventHandler(this.Btn_Up_Click);
             // 
@@ -185,7 +185,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Btn_Down.Name = "Btn_Down";
             this.Btn_Down.Size = new System.Drawing.Size(106, 26);
             this.Btn_Down.TabIndex = 6;
-            this.Btn_Down.Text = "下へ";
+            this.Btn_Down.Text = "Down";
             this.Btn_Down.UseVisualStyleBackColor = true;
             this.Btn_Down.Click += new System.EventHandler(this.Btn_Down_Click);
             // 
@@ -207,7 +207,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.GrpBox_System.Size = new System.Drawing.Size(360, 250);
             this.GrpBox_System.TabIndex = 1;
             this.GrpBox_System.TabStop = false;
-            this.GrpBox_System.Text = "システム設定";
+            this.GrpBox_System.Text = "System";
             // 
             // Chkbox_AgentEnable
             // 
@@ -215,7 +215,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Chkbox_AgentEnable.Location = new System.Drawing.Point(15, 24);
             this.Chkbox_AgentEnable.Name = "Chkbox_AgentEnable";
             this.Chkbox_AgentEnable.TabIndex = 0;
-            this.Chkbox_AgentEnable.Text = "エージェント有効";
+            this.Chkbox_AgentEnable.Text = "Agent enable";
             this.Chkbox_AgentEnable.UseVisualStyleBackColor = true;
             // 
             // Lbl_AgentMode
@@ -223,7 +223,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Lbl_AgentMode.AutoSize = true;
             this.Lbl_AgentMode.Location = new System.Drawing.Point(15, 62);
             this.Lbl_AgentMode.Name = "Lbl_AgentMode";
-            this.Lbl_AgentMode.Text = "エージェント動作";
+            this.Lbl_AgentMode.Text = "Agent mode";
             // 
             // Cbox_AgentMode
             // 
@@ -239,7 +239,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Lbl_AgentStartIpPortNum.AutoSize = true;
             this.Lbl_AgentStartIpPortNum.Location = new System.Drawing.Point(15, 98);
             this.Lbl_AgentStartIpPortNum.Name = "Lbl_AgentStartIpPortNum";
-            this.Lbl_AgentStartIpPortNum.Text = "エージェント開始ポート番号";
+            this.Lbl_AgentStartIpPortNum.Text = "Agent start port";
             // 
             // Tbox_AgentStartIpPortNum
             // 
@@ -253,7 +253,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Lbl_AdapterStartIpPortNum.AutoSize = true;
             this.Lbl_AdapterStartIpPortNum.Location = new System.Drawing.Point(15, 134);
             this.Lbl_AdapterStartIpPortNum.Name = "Lbl_AdapterStartIpPortNum";
-            this.Lbl_AdapterStartIpPortNum.Text = "アダプタ開始ポート番号";
+            this.Lbl_AdapterStartIpPortNum.Text = "Adapter start port";
             // 
             // Tbox_AdapterStartIpPortNum
             // 
@@ -267,7 +267,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Lbl_NcSamplingMinInterval.AutoSize = true;
             this.Lbl_NcSamplingMinInterval.Location = new System.Drawing.Point(15, 170);
             this.Lbl_NcSamplingMinInterval.Name = "Lbl_NcSamplingMinInterval";
-            this.Lbl_NcSamplingMinInterval.Text = "最小サンプリング間隔(ms)";
+            this.Lbl_NcSamplingMinInterval.Text = "Min. sampling interval (ms)";
             // 
             // Tbox_NcSamplingMinInterval
             // 
@@ -281,7 +281,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Lbl_Unit.AutoSize = true;
             this.Lbl_Unit.Location = new System.Drawing.Point(15, 206);
             this.Lbl_Unit.Name = "Lbl_Unit";
-            this.Lbl_Unit.Text = "単位系";
+            this.Lbl_Unit.Text = "Unit";
             // 
             // Cbox_Unit
             // 
@@ -307,7 +307,7 @@ namespace Rendatix.MtConnect.FormSettings
             // 
             this.TabPage_Macro.Controls.Add(this.Clbox_Macro);
             this.TabPage_Macro.Name = "TabPage_Macro";
-            this.TabPage_Macro.Text = "マクロ";
+            this.TabPage_Macro.Text = "Macro";
             this.TabPage_Macro.UseVisualStyleBackColor = true;
             // 
             // Clbox_Macro
@@ -322,7 +322,7 @@ namespace Rendatix.MtConnect.FormSettings
             // 
             this.TabPage_MRelay.Controls.Add(this.Clbox_MRelay);
             this.TabPage_MRelay.Name = "TabPage_MRelay";
-            this.TabPage_MRelay.Text = "Mリレー";
+            this.TabPage_MRelay.Text = "M relay";
             this.TabPage_MRelay.UseVisualStyleBackColor = true;
             // 
             // Clbox_MRelay
@@ -337,7 +337,7 @@ namespace Rendatix.MtConnect.FormSettings
             // 
             this.TabPage_DRegister.Controls.Add(this.Clbox_DRegister);
             this.TabPage_DRegister.Name = "TabPage_DRegister";
-            this.TabPage_DRegister.Text = "Dレジスタ";
+            this.TabPage_DRegister.Text = "D register";
             this.TabPage_DRegister.UseVisualStyleBackColor = true;
             // 
             // Clbox_DRegister
@@ -354,7 +354,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Btn_Save.Name = "Btn_Save";
             this.Btn_Save.Size = new System.Drawing.Size(100, 30);
             this.Btn_Save.TabIndex = 3;
-            this.Btn_Save.Text = "保存";
+            this.Btn_Save.Text = "Save";
             this.Btn_Save.UseVisualStyleBackColor = true;
             this.Btn_Save.Click += new System.EventHandler(this.Btn_Save_Click);
             // 
@@ -364,7 +364,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.Btn_Cancel.Name = "Btn_Cancel";
             this.Btn_Cancel.Size = new System.Drawing.Size(100, 30);
             this.Btn_Cancel.TabIndex = 4;
-            this.Btn_Cancel.Text = "キャンセル";
+            this.Btn_Cancel.Text = "Cancel";
             this.Btn_Cancel.UseVisualStyleBackColor = true;
             this.Btn_Cancel.Click += new System.EventHandler(this.Btn_Cancel_Click);
             // 
@@ -382,7 +382,7 @@ namespace Rendatix.MtConnect.FormSettings
             this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle;
             this.Name = "cFormSettings";
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
-            this.Text = "設定";
+            this.Text = "Settings";
             this.GrpBox_NcList.ResumeLayout(false);
             this.GrpBox_System.ResumeLayout(false);
             this.GrpBox_System.PerformLayout();

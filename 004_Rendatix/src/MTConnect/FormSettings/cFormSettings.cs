@@ -110,7 +110,7 @@ namespace Rendatix.MtConnect.FormSettings
             {
                 ListViewItem wLvItem = new ListViewItem(new string[] {
                     wNcInfo.Id,
-                    wNcInfo.Enable ? "有効" : "無効",
+                    wNcInfo.Enable ? "ON" : "OFF",
                     wNcInfo.NameOrIpAddress,
                     wNcInfo.IpPortNum.ToString(),
                     wNcInfo.CncSeries.ToString() });
