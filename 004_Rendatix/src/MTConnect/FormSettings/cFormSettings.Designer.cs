@@ -370,9 +370,6 @@ namespace Rendatix.MtConnect.FormSettings
             // 
             // cFormSettings
             // 
-            this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 12F);
-            this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
-            this.ClientSize = new System.Drawing.Size(760, 546);
             this.ControlBox = false;
             this.Controls.Add(this.GrpBox_NcList);
             this.Controls.Add(this.GrpBox_System);
@@ -380,9 +377,12 @@ namespace Rendatix.MtConnect.FormSettings
             this.Controls.Add(this.Btn_Save);
             this.Controls.Add(this.Btn_Cancel);
             this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle;
-            this.Name = "cFormSettings";
-            this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
+            // Text before ClientSize: a form without a control box gets its caption only with a
+            // text, and the caption taken later would come out of the client area.
             this.Text = "Settings";
+            this.ClientSize = new System.Drawing.Size(760, 546);
+            this.Name = "cFormSettings";
+            this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
             this.GrpBox_NcList.ResumeLayout(false);
             this.GrpBox_System.ResumeLayout(false);
             this.GrpBox_System.PerformLayout();

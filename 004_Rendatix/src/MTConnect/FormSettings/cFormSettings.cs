@@ -86,12 +86,20 @@ namespace Rendatix.MtConnect.FormSettings
 
         private void SetCheckedList(CheckedListBox Clbox, bool[] List, string Format, int Offset)
         {
-            Clbox.BeginUpdate();
+            // 項目は一括で登録する (1件ずつの Add は数千件で遅い)
+            string[] Names = new string[List.Length];
             for (int i = 0; i < List.Length; i++)
             {
-                Clbox.Items.Add(string.Format(Format, i + Offset), List[i]);
+                Names[i] = string.Format(Format, i + Offset);
             }
-            Clbox.EndUpdate();
+            Clbox.Items.AddRange(Names);
+            for (int i = 0; i < List.Length; i++)
+            {
+                if (List[i])
+                {
+                    Clbox.SetItemChecked(i, true);
+                }
+            }
         }
 
         private void GetCheckedList(CheckedListBox Clbox, bool[] List)
