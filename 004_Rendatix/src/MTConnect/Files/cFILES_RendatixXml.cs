@@ -101,6 +101,9 @@ namespace Rendatix.MtConnect.Files
                             case eReplaceSpecialWord.MacroVal:
                                 ReplaceMacroVal(sw, strLineIn);
                                 break;
+                            case eReplaceSpecialWord.DeviceDefStart:
+                            case eReplaceSpecialWord.DeviceDefEnd:
+                                break;
                             default:
                                 string strLineOut = Replace(strLineIn);
                                 sw.WriteLine(strLineOut);

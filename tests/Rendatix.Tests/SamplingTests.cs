@@ -1,0 +1,123 @@
+using System;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
+using System.Xml;
+using CncSim;
+using Rendatix.MtConnect.Common;
+using Rendatix.MtConnect.Files;
+using Rendatix.MtConnect.ManageNcSample;
+using Xunit;
+
+namespace Rendatix.Tests
+{
+    /// <summary>
+    /// R4/R5: Start and Stop as cFormMain joins them (cManageNcSample: Initialze, Submit, NotifyAssert on
+    /// the result, Stop), with the agent off, against CncSim on a free loopback port.
+    /// </summary>
+    public class SamplingTests : IDisposable
+    {
+        readonly string Temp = Path.Combine(Path.GetTempPath(), "PririRioSampling" + Guid.NewGuid().ToString("N"));
+        readonly CncServer Cnc = new CncServer(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "CncSim", "NC"));
+        readonly int AdapterPort = FreePort();
+        readonly int CncPort;
+        cManageNcSample Sample;
+        cCMN_NcSamplingResult Result;
+
+        public SamplingTests()
+        {
+            CncPort = Cnc.Start(0);
+        }
+
+        public void Dispose()
+        {
+            Cnc.Stop();
+            Directory.Delete(Temp, true);
+        }
+
+        static int FreePort()
+        {
+            TcpListener Free = new TcpListener(IPAddress.Loopback, 0);
+            Free.Start();
+            int Port = ((IPEndPoint)Free.LocalEndpoint).Port;
+            Free.Stop();
+            return Port;
+        }
+
+        /// <summary>Start with one NC (macro 500 and D0 published), then one sample submitted.</summary>
+        private void StartAndSubmit(eCMN_AgentMode Mode, int NcPort, Action WhileSampling)
+        {
+            cCMN_CmnObjs CmnObjs = new cCMN_CmnObjs();
+            string Base = AppDomain.CurrentDomain.BaseDirectory;
+            CmnObjs.AppInfo.FILES_BaseAgentCfg_FN = Path.Combine(Base, "base_agent.cfg");
+            CmnObjs.AppInfo.FILES_BaseRendatixXml_FN = Path.Combine(Base, "base_rendatix.xml");
+            CmnObjs.AppInfo.SetMtConnectFolder(Temp);
+            CmnObjs.FILES_Configuration.Items.WaitAgentStartUp = 0;
+            cFILES_Settings.cItems Items = CmnObjs.FILES_Settings.Items;
+            Items.NcInfoArrayList.Add(new cFILES_Settings.cNcInfo { Id = "NC1", NameOrIpAddress = "127.0.0.1", IpPortNum = NcPort });
+            Items.System.AgentEnable = false;
+            Items.System.AgentMode = Mode;
+            Items.System.AdapterStartIpPortNum = AdapterPort;
+            Items.MacroList[0] = true;
+            Items.Plc_DRegisterList[0] = true;
+            CmnObjs.DataItemInfo.CheckCount();
+
+            Sample = new cManageNcSample(CmnObjs, Arg => { Result = (cCMN_NcSamplingResult)Arg; Sample.NotifyAssert(); });
+            Assert.Equal(1, Sample.Initialze());
+            int Idx;
+            Assert.True(Sample.Submit(out Idx));
+            WhileSampling();
+            while (!Sample.IsStop)
+            {
+                Thread.Sleep(10);
+            }
+        }
+
+        [Theory]
+        [InlineData(eCMN_AgentMode.TYPE1, "AGENT/NC1/rendatix.xml")]
+        [InlineData(eCMN_AgentMode.TYPE2, "AGENT/rendatix.xml")]
+        public void Start_ServesSampledValuesOnTheAdapterPort_Stop_ClosesIt(eCMN_AgentMode Mode, string DeviceFile)
+        {
+            StringBuilder Lines = new StringBuilder();
+            StartAndSubmit(Mode, CncPort, () =>
+            {
+                using (TcpClient Agent = new TcpClient("127.0.0.1", AdapterPort))
+                {
+                    Agent.ReceiveTimeout = 20000;
+                    StreamReader Reader = new StreamReader(Agent.GetStream());
+                    // The sampled batch ends with the D registers.
+                    for (string Line = ""; !Line.EndsWith("|plc_d0000|1234"); Lines.AppendLine(Line))
+                    {
+                        Line = Reader.ReadLine();
+                    }
+                }
+            });
+            Assert.Equal(cCMN_NcSamplingResult.eSummaryResult.OK, Result.SummaryResult);
+            Assert.Contains("|avail|AVAILABLE", Lines.ToString());
+            Assert.Contains("|path_feedrate|1200", Lines.ToString());
+            Assert.Contains("|path_position_actual|125.000 -40.500 10.250", Lines.ToString());
+            Assert.Contains("|part_count_all_01|37", Lines.ToString());
+            Assert.Contains("|macro_500|12.5", Lines.ToString());
+
+            string Device = File.ReadAllText(Path.Combine(Temp, DeviceFile));
+            new XmlDocument().LoadXml(Device);
+            Assert.DoesNotContain("%", Device);
+            Assert.Contains("id=\"NC1_macro_500\"", Device);
+            Assert.Contains("id=\"NC1_plc_d0000\"", Device);
+
+            Sample.Stop();
+            Assert.Throws<SocketException>(() => new TcpClient("127.0.0.1", AdapterPort));
+        }
+
+        [Fact]
+        public void AnNcOnAClosedPort_GivesCommErrorConnectError()
+        {
+            StartAndSubmit(eCMN_AgentMode.TYPE1, FreePort(), () => { });
+            Sample.Stop();
+            Assert.Equal(cCMN_NcSamplingResult.eSummaryResult.CommError, Result.SummaryResult);
+            Assert.Equal(Rendatix.BCommLib.Result.ConnectError, Result.BCommResult);
+        }
+    }
+}
