@@ -98,6 +98,40 @@ namespace Rendatix.Tests
         }
 
         [Fact]
+        public void SecondInstance_IsRefused_AndLeavesTheFirstOnesFoldersAlone()
+        {
+            // Mono names a process after its runtime: a copy named PririRio names both instances as Windows does.
+            string Runtime = Path.Combine(App, "PririRio");
+            File.Copy(Process.GetCurrentProcess().MainModule.FileName, Runtime);
+            string MtConnect = Path.Combine(Temp, "mt"), Work = Path.Combine(MtConnect, "TEMP", "NC1");
+            cFILES_Configuration Configuration = new cFILES_Configuration();
+            Configuration.Items.DefaultMtConnectFolder = MtConnect;
+            Configuration.Save(Path.Combine(App, "PririRio.configs"));
+            Directory.CreateDirectory(Path.Combine(MtConnect, "AGENT"));
+            Directory.CreateDirectory(Work);
+            cFILES_Settings Settings = new cFILES_Settings();
+            Settings.Items.NcInfoArrayList.Add(new cFILES_Settings.cNcInfo { Id = "NC1" });
+            Settings.Save(Path.Combine(MtConnect, "PririRio.settings"));
+            ProcessStartInfo Info = new ProcessStartInfo(Runtime, "PririRio.exe") { WorkingDirectory = App, UseShellExecute = false };
+            using (Process First = Process.Start(Info))
+            {
+                for (int i = 0; i < 300 && Directory.Exists(Work); i++)
+                {
+                    Thread.Sleep(100);
+                }
+                Directory.CreateDirectory(Work);
+                using (Process Second = Process.Start(Info))
+                {
+                    bool Refused = Second.WaitForExit(30000);
+                    if (!Refused) Second.Kill();
+                    First.Kill();
+                    Assert.True(Refused);
+                }
+            }
+            Assert.True(Directory.Exists(Work));
+        }
+
+        [Fact]
         public void ShippedAlarmDefinitions_Load_AndNameAnAlarm()
         {
             cFILES_AlarmDef AlarmDef = new cFILES_AlarmDef();

@@ -37,6 +37,8 @@ namespace PririRio
 			// Forces the splash to paint now, because initialization below blocks the UI thread.
 			this.Refresh();
 			IntilaiszeCommonObjects();
+			// A refused second instance has closed this form already.
+			if (IsDisposed) return;
 
 			this.Visible = false;
 			cFormMain CmdForm = new cFormMain(CmnObjs);
@@ -62,9 +64,9 @@ namespace PririRio
 			if (tProcess.Length > 1)
 			{
 				Dialog.ConfirmDialog(eCMN_ErrorID.MultiExecError);
-				// Close only queues the form to close; initialization keeps running after this
-				// call.
+				// The refused instance initializes nothing, so it leaves the running one's folders alone.
 				Close();
+				return;
 			}
 
 			
