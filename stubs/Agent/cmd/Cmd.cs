@@ -1,7 +1,7 @@
 // Stand-in for Windows' cmd.exe, as far as 004's cAgentControl uses it:
-// "cmd.exe /c RunAgent.bat debug <agent.cfg>". Runs the named program, or the command lines of the
-// named batch file (rem, :: and echo lines skipped; %* and %1..%9 replaced by the arguments) one
-// after another, waiting for each. The file is looked for in the current folder, then along PATH.
+// "cmd.exe /c RunAgent.bat debug <agent.cfg>". Runs the command lines of the named batch file (rem
+// and echo lines skipped; %* replaced by the arguments) one after another, waiting for each. Files
+// are looked for in the current folder, then along PATH.
 // Windows names a process after its image ("agent" for agent.exe, which cAgentControl kills by
 // name); Mono names every managed process after its runtime. So a managed X.exe is run through a
 // copy of the Mono runtime named X beside it (made on first use).
@@ -29,33 +29,17 @@ namespace CmdStandIn
                 Console.Error.WriteLine("'{0}' is not recognized as a command or batch file.", args[c + 1]);
                 return 9009;
             }
-            string ext = Path.GetExtension(file).ToLowerInvariant();
-            if (ext != ".bat" && ext != ".cmd")
-                return Run(file, string.Join(" ", rest.Select(Quote)));
-
             int code = 0;
             foreach (string raw in File.ReadAllLines(file))
             {
                 string line = raw.Trim().TrimStart('@');
                 string word = line.Split(' ')[0].ToLowerInvariant();
-                if (line.Length == 0 || word == "rem" || word == "echo" || line.StartsWith("::"))
+                if (line.Length == 0 || word == "rem" || word == "echo")
                     continue;
                 line = line.Replace("%*", string.Join(" ", rest.Select(Quote)));
-                for (int i = 1; i <= 9; i++)
-                    line = line.Replace("%" + i, i <= rest.Length ? Quote(rest[i - 1]) : "");
-                string prog, progArgs;
-                if (line.StartsWith("\""))
-                {
-                    int end = line.IndexOf('"', 1);
-                    prog = end < 0 ? line.Substring(1) : line.Substring(1, end - 1);
-                    progArgs = end < 0 ? "" : line.Substring(end + 1).Trim();
-                }
-                else
-                {
-                    int sp = line.IndexOf(' ');
-                    prog = sp < 0 ? line : line.Substring(0, sp);
-                    progArgs = sp < 0 ? "" : line.Substring(sp + 1).Trim();
-                }
+                int sp = line.IndexOf(' ');
+                string prog = sp < 0 ? line : line.Substring(0, sp);
+                string progArgs = sp < 0 ? "" : line.Substring(sp + 1).Trim();
                 string path = Find(prog);
                 if (path == null)
                 {
