@@ -26,28 +26,13 @@ Namespace Logging
         Public Sub Debug(ex As Exception)
             Write(LogLevel.Debug, Nothing, Nothing, ex)
         End Sub
-        Public Sub Debug(message As String, ex As Exception)
-            Write(LogLevel.Debug, message, Nothing, ex)
-        End Sub
 
         Public Sub Info(format As String, ParamArray args() As Object)
             Write(LogLevel.Info, format, args, Nothing)
         End Sub
-        Public Sub Info(ex As Exception)
-            Write(LogLevel.Info, Nothing, Nothing, ex)
-        End Sub
-        Public Sub Info(message As String, ex As Exception)
-            Write(LogLevel.Info, message, Nothing, ex)
-        End Sub
 
         Public Sub Warning(format As String, ParamArray args() As Object)
             Write(LogLevel.Warning, format, args, Nothing)
-        End Sub
-        Public Sub Warning(ex As Exception)
-            Write(LogLevel.Warning, Nothing, Nothing, ex)
-        End Sub
-        Public Sub Warning(message As String, ex As Exception)
-            Write(LogLevel.Warning, message, Nothing, ex)
         End Sub
 
         Public Sub [Error](format As String, ParamArray args() As Object)
