@@ -33,10 +33,7 @@ Namespace Forms
     Public Class ExceptionDialog
         Inherits Form
 
-        Public ReadOnly Property Exception As Exception
-
         Public Sub New(ex As Exception)
-            _Exception = ex
             Dim details As New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Both, .WordWrap = False,
                 .Text = ex.ToString.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)}
             Dim message As New Label With {.Dock = DockStyle.Top, .Height = 48, .Padding = New Padding(8), .Text = ex.Message, .Font = New Font(Font, FontStyle.Bold)}

@@ -52,12 +52,6 @@ Namespace Forms
             RefreshCount()
         End Sub
 
-        Public ReadOnly Property MessageCount As Integer
-            Get
-                Return Messages.Count
-            End Get
-        End Property
-
         ''' <summary>
         ''' Adds a message; may be called from any thread.
         ''' </summary>
