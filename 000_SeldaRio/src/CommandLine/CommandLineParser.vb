@@ -10,17 +10,7 @@ Namespace CommandLine
 
         Public Property CaseSensitive As Boolean = True
 
-        Private _Arguments As IList(Of CmdArgument) = New List(Of CmdArgument)
-
-        Public Property Arguments As IList(Of CmdArgument)
-            Get
-                Return _Arguments
-            End Get
-            Set(value As IList(Of CmdArgument))
-                ' Copied, so an array given here still takes Add.
-                _Arguments = New List(Of CmdArgument)(value)
-            End Set
-        End Property
+        Public Property Arguments As IList(Of CmdArgument) = New List(Of CmdArgument)
 
         ''' <summary>
         ''' Parses the command line of this process.
