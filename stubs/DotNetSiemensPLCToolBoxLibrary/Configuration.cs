@@ -77,12 +77,9 @@ namespace DotNetSiemensPLCToolBoxLibrary.Communication.LibNoDave
 {
     public static class libnodave
     {
-        private static int _debug;
-
         // Sets the level of the library's debug output; this stand-in writes none.
         public static void daveSetDebug(int level)
         {
-            _debug = level;
         }
     }
 }
@@ -104,8 +101,6 @@ namespace DotNetSiemensPLCToolBoxLibrary.Communication.S7_xxx
 
     public class SZLData
     {
-        public short SzlId { get; set; }
-        public short Index { get; set; }
         public SZLDataset[] SZLDaten { get; set; }
     }
 }

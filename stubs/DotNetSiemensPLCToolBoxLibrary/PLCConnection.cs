@@ -135,7 +135,7 @@ namespace DotNetSiemensPLCToolBoxLibrary.Communication
             var sets = Request(string.Format("SZL {0} {1}", szlId, index)).Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries)
                 .Select(e => e.Split(':'))
                 .Select(e => (SZLDataset)new xy14Dataset { Index = short.Parse(e[0]), Anzahl = int.Parse(e[1]) });
-            return new SZLData { SzlId = szlId, Index = (short)index, SZLDaten = sets.ToArray() };
+            return new SZLData { SZLDaten = sets.ToArray() };
         }
 
         public PLCState PLCGetState()
