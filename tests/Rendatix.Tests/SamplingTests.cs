@@ -64,10 +64,11 @@ namespace Rendatix.Tests
             Items.Plc_DRegisterList[0] = true;
             CmnObjs.DataItemInfo.CheckCount();
 
-            Sample = new cManageNcSample(CmnObjs, Arg => { Result = (cCMN_NcSamplingResult)Arg; Sample.NotifyAssert(); });
+            // As cFormMain's Invoke onto its UI thread, the result waits until Submit has returned.
+            Sample = new cManageNcSample(CmnObjs, Arg => { lock (this) { Result = (cCMN_NcSamplingResult)Arg; Sample.NotifyAssert(); } });
             Assert.Equal(1, Sample.Initialze());
             int Idx;
-            Assert.True(Sample.Submit(out Idx));
+            lock (this) Assert.True(Sample.Submit(out Idx));
             WhileSampling();
             while (!Sample.IsStop)
             {
