@@ -50,7 +50,6 @@ namespace DotNetSiemensPLCToolBoxLibrary.DataTypes.Blocks.Step7V5
     // The values 1 to 8 are the type bytes of a data block's rows (see MC7Converter).
     public enum S7DataRowType
     {
-        UNKNOWN = 0,
         BOOL = 1, BYTE = 2, CHAR = 3, WORD = 4, INT = 5, DWORD = 6, DINT = 7, REAL = 8,
         TIME, TIME_OF_DAY, DATE, DATE_AND_TIME, S5TIME, TIMER, STRING,
         STRUCT, UDT, FB, SFB, ANY, POINTER, BLOCK_DB

@@ -19,7 +19,6 @@ namespace DotNetSiemensPLCToolBoxLibrary.DataTypes
 
     public enum PLCState
     {
-        Unknown,
         Stopped,
         Running
     }

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports DotNetSiemensPLCToolBoxLibrary.Communication
 Imports SeldaRio.S7Backup
 Imports Xunit
 
@@ -13,10 +14,12 @@ Public Class S7BackupCmdTests
 
     ''' <summary>
     ''' Runs S7BackupCmd.exe with Mono as a user does; gives its exit code as the console sees it.
+    ''' mpiAdapter (host:port) says where the MPI adapter listens.
     ''' </summary>
-    Private Shared Function Run(arguments As String, Optional ByRef output As String = Nothing) As Integer
+    Private Shared Function Run(arguments As String, Optional ByRef output As String = Nothing, Optional mpiAdapter As String = Nothing) As Integer
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(AppContext.BaseDirectory, "S7BackupCmd.exe") & """ " & arguments) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
+        If mpiAdapter IsNot Nothing Then info.EnvironmentVariables(PLCConnection.MpiAdapterVariable) = mpiAdapter
         Using p = Process.Start(info)
             output = p.StandardOutput.ReadToEnd
             p.WaitForExit()
@@ -54,11 +57,24 @@ Public Class S7BackupCmdTests
         Assert.Equal({"FC2", "OB1"}, S7BackupFile.LoadNew(dest).BackupData.Blocks.Select(Function(b) b.ShortName))
     End Sub
 
+    <Fact>
+    Public Sub UploadOverTheMpiAdapter()
+        Dim dest = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".s7bak")
+        Assert.Equal(0, Run("-Mpi=2 -Port=COM1 -Upload -Blocks=All -DestFile=" & dest, mpiAdapter:="127.0.0.1:" & _Sim.Port))
+        Dim file = S7BackupFile.LoadNew(dest)
+        Assert.Equal(11, file.BackupData.Blocks.Count)
+        Assert.Equal(LibNodaveConnectionTypes.MPI_über_Serial_Adapter, file.PLCConnection.ConnectionType)
+        Assert.Equal(2, file.PLCConnection.CpuMpi)
+        Assert.Equal("COM1", file.PLCConnection.ComPort)
+    End Sub
+
     <Theory>
     <InlineData("-help", -3, "Information")>
     <InlineData("-Tcp=127.0.0.1 -Blocks=All -DestFile=x.s7bak", -3, "No action specified")>
     <InlineData("-Tcp=127.0.0.1 -U -DestFile=x.s7bak", -3, "No blocks to load specified")>
-    <InlineData("-Tcp=127.0.0.1 -Port=x -U -Blocks=All -DestFile=x.s7bak", -1, "")>
+    <InlineData("-Tcp=127.0.0.1 -U -Blocks=All -Bogus", -3, "Unknown argument '-Bogus'")>
+    <InlineData("-Mpi=two -U -Blocks=All -DestFile=x.s7bak", -3, "Invalid value 'two' for argument '-Mpi'")>
+    <InlineData("-Tcp=127.0.0.1 -Port=x -U -Blocks=All -DestFile=x.s7bak", -1, "Conversion from string ""x"" to type 'Integer' is not valid")>
     <InlineData("-Tcp=127.0.0.1 -D -Blocks=All -DestFile=x.s7bak", -1, "not supported")>
     Public Sub ArgumentErrors(arguments As String, exitCode As Integer, message As String)
         Dim output As String = Nothing

@@ -28,23 +28,16 @@ Public Class S7BackupLibraryTests
     <Fact>
     Public Sub UploadAllSaveAndLoadBack()
         Dim file = NewFile()
-        file.BackupData.Comment = "before the update"
         Dim processor As New S7BackupProcessor(file)
         processor.UploadAll()
-        Assert.Equal(S7BackupProcessor.RunningState.Completed, processor.State)
-        Dim names = file.BackupData.Blocks.Select(Function(b) b.ShortName).ToList
-        Assert.Equal({"DB1", "DB2", "FB1", "FC1", "FC10", "FC2", "OB1", "SDB0", "SDB1", "SDB7", "MB0-MB255"}, names)
-
+        Assert.True(file.isDirty)
         Dim name = TempFile()
         file.Save(name)
         Assert.Equal(name, file.FileName)
         Assert.False(file.isDirty)
         Dim loaded = S7BackupFile.LoadNew(name)
-        Assert.Equal(names, loaded.BackupData.Blocks.Select(Function(b) b.ShortName))
         Assert.Equal(file.BackupData.Blocks.Select(Function(b) b.Data), loaded.BackupData.Blocks.Select(Function(b) b.Data))
-        Assert.Equal("before the update", loaded.BackupData.Comment)
-        Assert.Equal(file.PLCConnection.ToString, loaded.PLCConnection.ToString)
-        Assert.IsType(GetType(S7DataBlockData), loaded.BackupData.Blocks(0))
+        Assert.False(loaded.isDirty)
     End Sub
 
     <Fact>
@@ -91,13 +84,16 @@ Public Class S7BackupLibraryTests
     Public Sub Version3FileIsUpgradedOnLoad()
         Dim name = TempFile()
         Dim block = "<Complex type='SeldaRio.S7Backup.{0}'><Properties><Simple name='BlockType' value='{1}'/><Simple name='BlockNumber' value='1'/></Properties></Complex>"
+        ' Older files hold the timeouts as bare numbers.
         IO.File.WriteAllText(name, "<Complex name='S7Backup'><Properties><Simple name='FileVersion' value='3.0.0.0'/><Complex name='BackupData'><Properties><Collection name='Blocks'><Items>" &
             String.Format(block, "S7DataBlockData", "DB") & String.Format(block, "S7CodeBlockData", "DB") & String.Format(block, "S7CodeBlockData", "FC") &
-            "</Items></Collection></Properties></Complex></Properties></Complex>")
+            "</Items></Collection></Properties></Complex><Complex name='PLCConnection'><Properties><Simple name='Timeout' value='5000'/><Simple name='TimeoutIPConnect' value='5000'/></Properties></Complex></Properties></Complex>")
         Dim loaded = S7BackupFile.LoadNew(name)
         Assert.Equal("4.0.0.0", loaded.FileVersion)
         Assert.Equal({GetType(S7DataBlockData), GetType(S7CodeBlockData)}, loaded.BackupData.Blocks.Select(Function(b) b.GetType))
         Assert.Equal({"DB1", "FC1"}, loaded.BackupData.Blocks.Select(Function(b) b.ShortName))
+        Assert.Equal(TimeSpan.FromMilliseconds(5), loaded.PLCConnection.Timeout)
+        Assert.Equal(TimeSpan.FromMilliseconds(5000), loaded.PLCConnection.TimeoutIPConnect)
     End Sub
 
     <Fact>

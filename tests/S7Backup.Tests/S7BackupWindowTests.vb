@@ -1,8 +1,14 @@
+Imports System.Globalization
 Imports System.IO
+Imports System.Net.Sockets
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
 Imports DotNetSiemensPLCToolBoxLibrary.DataTypes
+Imports DotNetSiemensPLCToolBoxLibrary.DataTypes.Blocks.Step7V5
+Imports DotNetSiemensPLCToolBoxLibrary.PLCs.S7_xxx.MC7
 Imports S7_Backup
+Imports SeldaRio.Localization
+Imports SeldaRio.Logging
 Imports SeldaRio.S7Backup
 Imports Xunit
 
@@ -43,6 +49,31 @@ Public Class S7BackupWindowTests
     Private Shared Function Names(list As ListView) As List(Of String)
         Return list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList
     End Function
+
+    Private Shared Sub WaitUntil(condition As Func(Of Boolean))
+        Dim timeout = Date.Now.AddSeconds(10)
+        Do Until condition() OrElse Date.Now > timeout
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        Assert.True(condition())
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action while a timer on this thread hands the dialog on top to answer, as its user
+    ''' would work it.
+    ''' </summary>
+    Private Shared Sub Answering(answer As Action(Of Form), action As Action)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       Dim dialog = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                       ' Answered after the tick: an answer may open a dialog of its own.
+                                       If dialog IsNot Nothing Then dialog.BeginInvoke(answer, dialog)
+                                   End Sub
+            timer.Start()
+            action()
+        End Using
+    End Sub
 
     <Fact>
     Public Sub OpenArgumentShowsTheFilesBlocksAndDroppedFileOpens()
@@ -132,6 +163,133 @@ Public Class S7BackupWindowTests
     End Sub
 
     <Fact>
+    Public Sub ViewShowsDataBlockRowsCodeBlockAwlAndOtherBlocksAsBytes()
+        Dim task = NewTask()
+        task.S7BackupEngine.Upload({New S7DataBlockData(1), New S7CodeBlockData(1, PLCBlockType.FC), New S7HWBlockData(0)})
+        Dim bytes = task.GetOfflineBlocks.Select(Function(b) Convert.FromBase64String(b.Data)).ToList
+        Dim selection As New TaskBlockSelection With {.SelectedTask = task}
+        Using Host(selection)
+            For Each item As ListViewItem In selection.ListViewOfflineBlocks.Items
+                item.Selected = True
+                selection.ViewToolStripMenuItem.PerformClick()
+                item.Selected = False
+            Next
+            Using db = Application.OpenForms.OfType(Of DBViewDialog).Single, awl = Application.OpenForms.OfType(Of AwlViewDialog).Single, binary = Application.OpenForms.OfType(Of BinaryViewDialog).Single
+                Dim grid = db.TreeGridView.Controls.OfType(Of DataGridView).Single
+                WaitUntil(Function() grid.Rows.Count > 2)
+                ' Below the block and its STRUCT: name, type, current and initial value of each row.
+                Dim rows = CType(MC7Converter.GetAWLBlock(bytes(0), 0), S7DataBlock).Structure.Children.Cast(Of S7DataRow)
+                Assert.Equal(rows.Select(Function(r) New Object() {r.Name, r.DataTypeAsString, r.Value, r.StartValue}),
+                             grid.Rows.Cast(Of DataGridViewRow).Skip(2).Select(Function(r) r.Cells.Cast(Of DataGridViewCell).Take(4).Select(Function(c) c.Value).ToArray))
+                Assert.Equal(MC7Converter.GetAWLBlock(bytes(1), 0).ToString, awl.Awl)
+                Assert.Contains("0:" & vbTab & "|" & vbTab & String.Join(vbTab, bytes(2).Take(10).Select(Function(b) b.ToString("X"))), binary.TextBox.Text)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckPlcConnectionReportsOkOrTheFailureWithItsException()
+        Dim control As New TaskControl With {.SelectedTask = NewTask()}
+        Using Host(control)
+            Dim messages As New List(Of String)
+            Dim failure As Object = Nothing
+            Dim answer = Sub(dialog As Form)
+                             Dim check = TryCast(dialog, CheckPLCConnection)
+                             If check Is Nothing Then
+                                 ' The details of the failure.
+                                 failure = dialog.Controls.OfType(Of PropertyGrid).Single.SelectedObject
+                                 dialog.Close()
+                             ElseIf check.ButtonDetail.Visible AndAlso failure Is Nothing Then
+                                 check.ButtonDetail.PerformClick()
+                             ElseIf check.ButtonOK.Visible Then
+                                 messages.Add(check.TextBoxMessage.Text)
+                                 check.ButtonOK.PerformClick()
+                             End If
+                         End Sub
+            Answering(answer, AddressOf control.ToolStripButtonCheckPLC.PerformClick)
+            control.SelectedTask.BackupFile.PLCConnection.Port = PlcSimProcess.FreePort
+            Answering(answer, AddressOf control.ToolStripButtonCheckPLC.PerformClick)
+            Assert.Equal({"The connection to the PLC is OK.", "The connection to the PLC failed."}, messages)
+            Assert.IsType(Of SocketException)(failure)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlcTabStopsThePlcAfterYesAndStartsItAgain()
+        Dim plc As New PLCControl
+        Using Host(plc)
+            plc.SelectedTask = NewTask()
+            WaitUntil(Function() plc.LabelPLCState.Text = "Running")
+            Answering(Sub(question) question.Controls.OfType(Of Button).Single(Function(b) b.Text = "Yes").PerformClick(), AddressOf plc.ButtonStopPlc.PerformClick)
+            WaitUntil(Function() plc.LabelPLCState.Text = "Stopped" AndAlso plc.Panel1.Enabled)
+            plc.ButtonStartPlc.PerformClick()
+            WaitUntil(Function() plc.LabelPLCState.Text = "Running")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LanguageGermanChangesTheTextsAndAboutShowsNameAndVersion()
+        Dim texts As New List(Of String)
+        Dim about As New List(Of String)
+        ' The program runs as started, on a thread of its own: as the entry assembly, it gives the
+        ' About dialog its name and version and the language dialog its languages.
+        Dim program As New Threading.Thread(Sub() AppDomain.CurrentDomain.ExecuteAssembly(GetType(Main).Assembly.Location)) With {.IsBackground = True}
+        program.Start()
+        Try
+            Dim window As Main = Nothing
+            WaitUntil(Function()
+                          window = Application.OpenForms.OfType(Of Main).FirstOrDefault
+                          Return window IsNot Nothing
+                      End Function)
+            Dim done = window.BeginInvoke(Sub()
+                                              Answering(Sub(dialog)
+                                                            Dim cultures = TryCast(dialog, CultureSelectionDialog)
+                                                            If cultures Is Nothing Then
+                                                                about.AddRange(dialog.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)).Select(Function(c) c.Text))
+                                                            Else
+                                                                Dim list = cultures.Controls.OfType(Of ListBox).Single
+                                                                list.SelectedItem = list.Items.Cast(Of CultureInfo).FirstOrDefault(Function(c) c.Name = "de")
+                                                            End If
+                                                            CType(dialog.AcceptButton, Button).PerformClick()
+                                                        End Sub,
+                                                        Sub()
+                                                            window.LanguageToolStripMenuItem.PerformClick()
+                                                            window.AboutToolStripMenuItem.PerformClick()
+                                                        End Sub)
+                                              texts.AddRange({window.FileToolStripMenuItem.Text, window.TaskControl.TabPageSettings.Text})
+                                              window.Close()
+                                          End Sub)
+            Assert.True(done.AsyncWaitHandle.WaitOne(30000))
+            window.EndInvoke(done)
+            Assert.True(program.Join(10000))
+        Finally
+            CultureInfo.DefaultThreadCurrentUICulture = Nothing
+        End Try
+        Assert.Equal({"&Datei", "Einstellungen"}, texts)
+        Assert.Contains("S7 Backup", about)
+        Assert.Contains("Version " & GetType(Main).Assembly.GetName.Version.ToString, about)
+    End Sub
+
+    <Fact>
+    Public Sub LoggedMessageIsShownAndCountedUntilCleared()
+        Using window As New Main
+            window.Show()
+            Dim bar = window.MessageLogView.Controls.OfType(Of ToolStrip).Single
+            Dim list = window.MessageLogView.Controls.OfType(Of ListView).Single
+            Dim clear = bar.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Clear")
+            clear.PerformClick()
+            Dim log As New Logger("PLC")
+            log.Warning("Valve {0} open", 3)
+            Dim item = list.Items.Cast(Of ListViewItem).Single
+            Assert.Equal({"Warning", "PLC: Valve 3 open"}, {item.SubItems(1).Text, item.SubItems(2).Text})
+            Assert.Contains("1 messages", bar.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+            clear.PerformClick()
+            Assert.Empty(list.Items)
+            Assert.Contains("0 messages", bar.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ExportWritesTheSelectedOfflineBlocks()
         Dim task = NewTask()
         task.S7BackupEngine.Upload({New S7CodeBlockData(1, PLCBlockType.OB), New S7DataBlockData(2), New S7MarkerData(0, 4)})
@@ -144,8 +302,9 @@ Public Class S7BackupWindowTests
             S7BackupBlockExporter.ExportToBinaryFile(selection.SelectedOfflineBlocks, folder)
             S7BackupBlockExporter.ExportToAwlFile(selection.SelectedOfflineBlocks, folder)
             Assert.Equal({"DB2.awl", "DB2.bin", "MB0-MB3.bin", "OB1.awl", "OB1.bin"}, folder.GetFiles.Select(Function(f) f.Name).OrderBy(Function(n) n, StringComparer.Ordinal))
-            Assert.Equal(Convert.FromBase64String(task.GetOfflineBlocks.First.Data), File.ReadAllBytes(Path.Combine(folder.FullName, "OB1.bin")))
-            Assert.StartsWith("ORGANIZATION_BLOCK OB 1", File.ReadAllText(Path.Combine(folder.FullName, "OB1.awl")))
+            Dim ob1 = Convert.FromBase64String(task.GetOfflineBlocks.First.Data)
+            Assert.Equal(ob1, File.ReadAllBytes(Path.Combine(folder.FullName, "OB1.bin")))
+            Assert.Equal(MC7Converter.GetAWLBlock(ob1, 0).ToString, File.ReadAllText(Path.Combine(folder.FullName, "OB1.awl")))
         End Using
     End Sub
 End Class

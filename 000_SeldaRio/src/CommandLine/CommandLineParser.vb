@@ -37,8 +37,6 @@ Namespace CommandLine
                 If argument Is Nothing Then Throw New ArgumentException(String.Format("Unknown argument '{0}'", part))
                 argument.SetValue(If(separator < 0, Nothing, part.Substring(separator + 1)))
             Next
-            Dim missing = Arguments.FirstOrDefault(Function(a) Not a.IsOptional AndAlso Not a.WasPresent)
-            If missing IsNot Nothing Then Throw New ArgumentException(String.Format("Argument '-{0}' is missing", missing.Name))
         End Sub
 
     End Class
@@ -47,7 +45,6 @@ Namespace CommandLine
 
         Public ReadOnly Property Name As String
         Public Property Aliases As String() = {}
-        ''' <summary>Arguments are optional; Parse throws when one that is not is missing.</summary>
         Public Property IsOptional As Boolean = True
         Public Property WasPresent As Boolean
 

@@ -208,12 +208,6 @@ Namespace Forms
             Me.View = view
         End Sub
 
-        Public Overrides ReadOnly Property IsThreadSafe As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
         Public Overrides Sub Write(message As String)
             WriteLine(message, Nothing)
         End Sub

@@ -13,13 +13,9 @@ Namespace Logging
         Public Shared Sub SetUpDefaultListeners()
             Trace.AutoFlush = True
             Trace.Listeners.Add(New LevelTraceListener(Console.Error, LogLevel.Warning, False))
-            Try
-                Dim program = Path.GetFileNameWithoutExtension(If(Reflection.Assembly.GetEntryAssembly()?.Location, "SeldaRio"))
-                Dim writer As New StreamWriter(Path.Combine(Path.GetTempPath(), program & ".log"), True) With {.AutoFlush = True}
-                Trace.Listeners.Add(New LevelTraceListener(TextWriter.Synchronized(writer), LogLevel.Debug, True))
-            Catch ex As Exception
-                Trace.WriteLine("No log file: " & ex.Message, LogLevel.Warning.ToString)
-            End Try
+            Dim program = Path.GetFileNameWithoutExtension(If(Reflection.Assembly.GetEntryAssembly()?.Location, "SeldaRio"))
+            Dim writer As New StreamWriter(Path.Combine(Path.GetTempPath(), program & ".log"), True) With {.AutoFlush = True}
+            Trace.Listeners.Add(New LevelTraceListener(TextWriter.Synchronized(writer), LogLevel.Debug, True))
         End Sub
 
     End Class

@@ -7,8 +7,8 @@ Namespace XML
     ''' <summary>
     ''' Writes an object as an XML document and reads it back. An object is a Complex element with
     ''' its full type name in "type" and its public read/write properties under Properties; a value
-    ''' with a text form (string, number, enum by name, date, TimeSpan, byte array as Base64) is a
-    ''' Simple element with "value"; a list or array is a Collection element with its entries under
+    ''' with a text form (string, number, enum by name, date, TimeSpan) is a
+    ''' Simple element with "value"; a list is a Collection element with its entries under
     ''' Items. A property's element has its name in "name"; a property that is Nothing is left out.
     ''' Reading creates the type that "type" names and skips properties the type does not have.
     ''' </summary>
@@ -86,13 +86,6 @@ Namespace XML
                 Case "Collection"
                     Dim itemType = ElementType(type)
                     Dim items = element.SelectNodes("Items/*").OfType(Of XmlElement).Select(Function(item) ReadValue(item, itemType)).ToList
-                    If type.IsArray Then
-                        Dim array = System.Array.CreateInstance(itemType, items.Count)
-                        For i = 0 To items.Count - 1
-                            array.SetValue(items(i), i)
-                        Next
-                        Return array
-                    End If
                     If type.IsInterface OrElse type.IsAbstract Then type = GetType(List(Of )).MakeGenericType(itemType)
                     Dim list = CType(Activator.CreateInstance(type, True), IList)
                     items.ForEach(Sub(item) list.Add(item))
@@ -116,11 +109,10 @@ Namespace XML
 
         Private Shared Function IsSimple(type As Type) As Boolean
             type = If(Nullable.GetUnderlyingType(type), type)
-            Return type.IsPrimitive OrElse type.IsEnum OrElse {GetType(String), GetType(Decimal), GetType(Date), GetType(TimeSpan), GetType(Guid), GetType(Byte())}.Contains(type)
+            Return type.IsPrimitive OrElse type.IsEnum OrElse {GetType(String), GetType(Date), GetType(TimeSpan)}.Contains(type)
         End Function
 
         Private Shared Function ToText(value As Object) As String
-            If TypeOf value Is Byte() Then Return Convert.ToBase64String(CType(value, Byte()))
             If TypeOf value Is Date Then Return CDate(value).ToString("o", CultureInfo.InvariantCulture)
             Return TypeDescriptor.GetConverter(value.GetType).ConvertToInvariantString(value)
         End Function
@@ -131,13 +123,11 @@ Namespace XML
         Private Shared Function FromText(text As String, type As Type) As Object
             type = If(Nullable.GetUnderlyingType(type), type)
             If type Is GetType(Object) OrElse type Is GetType(String) Then Return text
-            If type Is GetType(Byte()) Then Return Convert.FromBase64String(text)
             If type Is GetType(Date) Then Return Date.Parse(text, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind)
             Return TypeDescriptor.GetConverter(type).ConvertFromInvariantString(text)
         End Function
 
         Private Shared Function ElementType(type As Type) As Type
-            If type.IsArray Then Return type.GetElementType
             Dim enumerable = {type}.Concat(type.GetInterfaces).FirstOrDefault(Function(t) t.IsGenericType AndAlso t.GetGenericTypeDefinition Is GetType(IEnumerable(Of )))
             Return If(enumerable Is Nothing, GetType(Object), enumerable.GetGenericArguments(0))
         End Function
