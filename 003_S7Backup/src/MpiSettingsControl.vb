@@ -92,6 +92,12 @@ Public Class MpiSettingsControl
         Next
     End Sub
 
+    Private Sub NumericUpDown_Leave(sender As Object, e As EventArgs) Handles NumericUpDownLoaclMPI.Leave, NumericUpDownPlcMPI.Leave
+        ' Mono's NumericUpDown can miss a typed change and keep its old Value; validating the text
+        ' sets the Value, and its binding writes it.
+        GetType(UpDownBase).GetMethod("ValidateEditText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sender, Nothing)
+    End Sub
+
     Sub New()
 
         ' Dieser Aufruf ist für den Designer erforderlich.

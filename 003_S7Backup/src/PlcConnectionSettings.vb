@@ -177,6 +177,12 @@ Public Class PlcConnectionSettings
         Me.RefreshConnectionDetails()
     End Sub
 
+    Private Sub NumericUpDown_Leave(sender As Object, e As EventArgs) Handles NumericUpDownCPURack.Leave, NumericUpDownCPUSlot.Leave, NumericUpDownTimeout.Leave
+        ' Mono's NumericUpDown can miss a typed change and keep its old Value; validating the text
+        ' sets the Value, and its binding writes it.
+        GetType(UpDownBase).GetMethod("ValidateEditText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sender, Nothing)
+    End Sub
+
 #End Region
 
 #Region "CTOR"

@@ -17,6 +17,7 @@ Partial Class ReachablePlcDialog
 
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ReachablePlcDialog))
         Me.ListBoxPlcs = New System.Windows.Forms.ListBox()
         Me.ButtonSearch = New System.Windows.Forms.Button()
         Me.ButtonSettings = New System.Windows.Forms.Button()
@@ -28,52 +29,41 @@ Partial Class ReachablePlcDialog
         '
         'ListBoxPlcs
         '
-        Me.ListBoxPlcs.Location = New System.Drawing.Point(12, 44)
+        resources.ApplyResources(Me.ListBoxPlcs, "ListBoxPlcs")
         Me.ListBoxPlcs.Name = "ListBoxPlcs"
-        Me.ListBoxPlcs.Size = New System.Drawing.Size(356, 160)
         '
         'ButtonSearch
         '
-        Me.ButtonSearch.Location = New System.Drawing.Point(12, 10)
+        resources.ApplyResources(Me.ButtonSearch, "ButtonSearch")
         Me.ButtonSearch.Name = "ButtonSearch"
-        Me.ButtonSearch.Size = New System.Drawing.Size(100, 28)
-        Me.ButtonSearch.Text = "Search"
         '
         'ButtonSettings
         '
-        Me.ButtonSettings.Location = New System.Drawing.Point(118, 10)
+        resources.ApplyResources(Me.ButtonSettings, "ButtonSettings")
         Me.ButtonSettings.Name = "ButtonSettings"
-        Me.ButtonSettings.Size = New System.Drawing.Size(100, 28)
-        Me.ButtonSettings.Text = "Settings..."
         '
         'LabelState
         '
-        Me.LabelState.Location = New System.Drawing.Point(12, 214)
+        resources.ApplyResources(Me.LabelState, "LabelState")
         Me.LabelState.Name = "LabelState"
-        Me.LabelState.Size = New System.Drawing.Size(180, 28)
-        Me.LabelState.Text = "Choose the adapters, then Search."
         '
         'ButtonOK
         '
         Me.ButtonOK.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.ButtonOK.Location = New System.Drawing.Point(202, 214)
+        resources.ApplyResources(Me.ButtonOK, "ButtonOK")
         Me.ButtonOK.Name = "ButtonOK"
-        Me.ButtonOK.Size = New System.Drawing.Size(80, 28)
-        Me.ButtonOK.Text = "OK"
         '
         'ButtonCancel
         '
         Me.ButtonCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.ButtonCancel.Location = New System.Drawing.Point(288, 214)
+        resources.ApplyResources(Me.ButtonCancel, "ButtonCancel")
         Me.ButtonCancel.Name = "ButtonCancel"
-        Me.ButtonCancel.Size = New System.Drawing.Size(80, 28)
-        Me.ButtonCancel.Text = "Cancel"
         '
         'ReachablePlcDialog
         '
         Me.AcceptButton = Me.ButtonOK
         Me.CancelButton = Me.ButtonCancel
-        Me.ClientSize = New System.Drawing.Size(380, 254)
+        resources.ApplyResources(Me, "$this")
         Me.Controls.Add(Me.ListBoxPlcs)
         Me.Controls.Add(Me.ButtonSearch)
         Me.Controls.Add(Me.ButtonSettings)
@@ -85,8 +75,6 @@ Partial Class ReachablePlcDialog
         Me.MinimizeBox = False
         Me.Name = "ReachablePlcDialog"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
-        Me.Text = "Find PLCs"
         Me.ResumeLayout(False)
 
     End Sub

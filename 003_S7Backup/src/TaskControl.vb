@@ -116,6 +116,8 @@ Public Class TaskControl
 
         Dim propertyGridDialog As New SeldaRio.Forms.PropertyGridDialog(Me.SelectedTask.S7ConnectionSettings)
         propertyGridDialog.ShowDialog(Me)
+        ' The grid edits the connection directly; rebinding shows its new values in the settings view.
+        TaskSettingsControl.S7BackupFile = SelectedTask.BackupFile
 
     End Sub
 End Class

@@ -18,6 +18,7 @@ Partial Class TaskStateDialog
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(TaskStateDialog))
         Me.Label1 = New System.Windows.Forms.Label()
         Me.LabelBlock = New System.Windows.Forms.Label()
         Me.ProgressBar = New System.Windows.Forms.ProgressBar()
@@ -33,64 +34,49 @@ Partial Class TaskStateDialog
         '
         'Label1
         '
-        Me.Label1.Location = New System.Drawing.Point(12, 12)
-        Me.Label1.Size = New System.Drawing.Size(90, 20)
-        Me.Label1.Text = "Block:"
+        resources.ApplyResources(Me.Label1, "Label1")
         '
         'LabelBlock
         '
-        Me.LabelBlock.Location = New System.Drawing.Point(108, 12)
+        resources.ApplyResources(Me.LabelBlock, "LabelBlock")
         Me.LabelBlock.Name = "LabelBlock"
-        Me.LabelBlock.Size = New System.Drawing.Size(260, 20)
         '
         'ProgressBar
         '
-        Me.ProgressBar.Location = New System.Drawing.Point(12, 38)
+        resources.ApplyResources(Me.ProgressBar, "ProgressBar")
         Me.ProgressBar.Name = "ProgressBar"
-        Me.ProgressBar.Size = New System.Drawing.Size(356, 20)
         '
         'Label2
         '
-        Me.Label2.Location = New System.Drawing.Point(12, 66)
-        Me.Label2.Size = New System.Drawing.Size(90, 20)
-        Me.Label2.Text = "Transferred:"
+        resources.ApplyResources(Me.Label2, "Label2")
         '
         'LabelBytes
         '
-        Me.LabelBytes.Location = New System.Drawing.Point(108, 66)
+        resources.ApplyResources(Me.LabelBytes, "LabelBytes")
         Me.LabelBytes.Name = "LabelBytes"
-        Me.LabelBytes.Size = New System.Drawing.Size(260, 20)
         '
         'Label3
         '
-        Me.Label3.Location = New System.Drawing.Point(12, 88)
-        Me.Label3.Size = New System.Drawing.Size(90, 20)
-        Me.Label3.Text = "Speed:"
+        resources.ApplyResources(Me.Label3, "Label3")
         '
         'LabelSpeed
         '
-        Me.LabelSpeed.Location = New System.Drawing.Point(108, 88)
+        resources.ApplyResources(Me.LabelSpeed, "LabelSpeed")
         Me.LabelSpeed.Name = "LabelSpeed"
-        Me.LabelSpeed.Size = New System.Drawing.Size(260, 20)
         '
         'Label4
         '
-        Me.Label4.Location = New System.Drawing.Point(12, 110)
-        Me.Label4.Size = New System.Drawing.Size(90, 20)
-        Me.Label4.Text = "Time:"
+        resources.ApplyResources(Me.Label4, "Label4")
         '
         'LabelTime
         '
-        Me.LabelTime.Location = New System.Drawing.Point(108, 110)
+        resources.ApplyResources(Me.LabelTime, "LabelTime")
         Me.LabelTime.Name = "LabelTime"
-        Me.LabelTime.Size = New System.Drawing.Size(260, 20)
         '
         'ButtonAbort
         '
-        Me.ButtonAbort.Location = New System.Drawing.Point(288, 138)
+        resources.ApplyResources(Me.ButtonAbort, "ButtonAbort")
         Me.ButtonAbort.Name = "ButtonAbort"
-        Me.ButtonAbort.Size = New System.Drawing.Size(80, 28)
-        Me.ButtonAbort.Text = "Abort"
         '
         'TimerElapsed
         '
@@ -99,7 +85,7 @@ Partial Class TaskStateDialog
         '
         'TaskStateDialog
         '
-        Me.ClientSize = New System.Drawing.Size(380, 190)
+        resources.ApplyResources(Me, "$this")
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.LabelBlock)
         Me.Controls.Add(Me.ProgressBar)
@@ -114,8 +100,6 @@ Partial Class TaskStateDialog
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.Name = "TaskStateDialog"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
-        Me.Text = "Transfer"
         Me.ResumeLayout(False)
 
     End Sub

@@ -36,6 +36,12 @@ Public Class TcpSettingsControl
         End If
     End Sub
     
+    Private Sub NumericUpDownPort_Leave(sender As Object, e As EventArgs) Handles NumericUpDownPort.Leave
+        ' Mono's NumericUpDown can miss a typed change and keep its old Value; validating the text
+        ' sets the Value, and its binding writes it.
+        GetType(UpDownBase).GetMethod("ValidateEditText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sender, Nothing)
+    End Sub
+
     Private Sub PlcConnectionSettings_Load(sender As Object, e As EventArgs) Handles Me.Load
         InitView()
         SetupTooltipes()

@@ -38,6 +38,8 @@ namespace DotNetSiemensPLCToolBoxLibrary.Communication
         public PLCConnection(PLCConnectionConfiguration configuration)
         {
             Configuration = configuration;
+            // A changed configuration drops the open connection, so the next call connects anew.
+            configuration.PropertyChanged += (sender, e) => Disconnect();
         }
 
         public void Connect()

@@ -148,4 +148,40 @@ Public Class S7BackupWindowTests
             Assert.StartsWith("ORGANIZATION_BLOCK OB 1", File.ReadAllText(Path.Combine(folder.FullName, "OB1.awl")))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub DigitTypedInARackFieldIsInTheSavedFile()
+        Dim task = NewTask()
+        Dim settings As New TaskSettingsControl With {.S7BackupFile = task.BackupFile}
+        Using Host(settings)
+            Dim rack = settings.PlcConnectionSettings1.NumericUpDownCPURack
+            ' A 1 typed over the shown 0, then the next field is entered.
+            rack.Focus()
+            rack.Controls.OfType(Of TextBox).Single.Text = "1"
+            settings.PlcConnectionSettings1.NumericUpDownCPUSlot.Focus()
+            Dim name = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".s7bak")
+            task.Save(name)
+            Assert.Equal(1, S7BackupFile.LoadNew(name).PLCConnection.CpuRack)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DownloadAfterAPortChangeReachesThePlcAtTheNewPort()
+        Dim task = NewTask()
+        task.S7BackupEngine.Upload({New S7MarkerData(0, 8)})
+        Dim markers = task.GetOfflineBlocks.Single
+        Dim bytes = Convert.FromBase64String(markers.Data)
+        bytes(6) = 66
+        markers.Data = Convert.ToBase64String(bytes)
+        ' The PLC tab's state read leaves the connection to the first PLC open.
+        task.GetCpuStatus()
+        Using other As New PlcSimProcess
+            task.BackupFile.PLCConnection.Port = other.Port
+            task.S7BackupEngine.Download({markers})
+            Dim check = NewTask()
+            check.BackupFile.PLCConnection.Port = other.Port
+            check.S7BackupEngine.Upload({New S7MarkerData(0, 8)})
+            Assert.Equal(66, Convert.FromBase64String(check.GetOfflineBlocks.Single.Data)(6))
+        End Using
+    End Sub
 End Class

@@ -52,7 +52,10 @@ Namespace Forms
         Protected ReadOnly PropertyGrid As New PropertyGrid
 
         Public Sub New(obj As Object)
-            Arrange(Me, If(obj Is Nothing, "Properties", obj.GetType.Name), New Size(460, 520), PropertyGrid, DialogButton("Close", DialogResult.OK))
+            Dim closeButton = DialogButton("Close", DialogResult.OK)
+            Arrange(Me, If(obj Is Nothing, "Properties", obj.GetType.Name), New Size(460, 520), PropertyGrid, closeButton)
+            ' A DialogResult closes only a dialog shown modal; View properties shows this one modeless.
+            AddHandler closeButton.Click, Sub(s, e) Close()
             MaximizeBox = True
             PropertyGrid.SelectedObject = obj
         End Sub
