@@ -1,9 +1,12 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Threading;
+using System.Windows.Forms;
 using Rendatix.MtConnect.Common;
 using Rendatix.MtConnect.Files;
+using Rendatix.MtConnect.FormMain;
 using Xunit;
 
 namespace Rendatix.Tests
@@ -14,6 +17,7 @@ namespace Rendatix.Tests
     /// dialog symbols: the message dialogs then fail to open, which cCMN_Dialog passes over, so the start
     /// runs through unattended. The test ends the program once the start has done its work.
     /// </summary>
+    [Collection("cFormMain kills every agent")]
     public class StartTests : IDisposable
     {
         readonly string Temp = Path.Combine(Path.GetTempPath(), "PririRioStart" + Guid.NewGuid().ToString("N"));
@@ -132,11 +136,57 @@ namespace Rendatix.Tests
         }
 
         [Fact]
+        public void MtConnectFolderThatCannotBeCreated_EndsTheStart()
+        {
+            // A folder below an existing file cannot be created. Only the warning symbol is there: the folder error
+            // dialog is passed over, and a start that went on would wait in its next dialog (settings not found).
+            // The program ends by itself: no dialog and no main window waits.
+            File.WriteAllText(Path.Combine(Temp, "file"), "x");
+            Directory.CreateDirectory(Path.Combine(App, "Resources", "Symbol"));
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Resources", "Symbol", "Warning.png"), Path.Combine(App, "Resources", "Symbol", "Warning.png"));
+            cFILES_Configuration Configuration = new cFILES_Configuration();
+            Configuration.Items.DefaultMtConnectFolder = Path.Combine(Temp, "file", "mt");
+            Configuration.Save(Path.Combine(App, "PririRio.configs"));
+            ProcessStartInfo Info = new ProcessStartInfo("mono", "\"" + Path.Combine(App, "PririRio.exe") + "\"") { WorkingDirectory = Temp, UseShellExecute = false };
+            using (Process Program = Process.Start(Info))
+            {
+                bool Ended = Program.WaitForExit(30000);
+                if (!Ended) Program.Kill();
+                Assert.True(Ended);
+            }
+        }
+
+        [Fact]
         public void ShippedAlarmDefinitions_Load_AndNameAnAlarm()
         {
             cFILES_AlarmDef AlarmDef = new cFILES_AlarmDef();
             Assert.True(AlarmDef.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "alarmdef.csv")));
             Assert.Equal("SV0401 0002 Servo not ready", AlarmDef.GetAlarmMsg("0304010002"));
+        }
+    }
+
+    /// <summary>R2: the main window's status list, as cFormMain fills it from the settings.</summary>
+    [Collection("cFormMain kills every agent")]
+    public class MainWindowTests
+    {
+        [Fact]
+        public void StatusList_ShowsEachEnabledNc_WithItsAgentAndAdapterPorts()
+        {
+            cCMN_CmnObjs CmnObjs = new cCMN_CmnObjs();
+            cFILES_Settings.cItems Items = CmnObjs.FILES_Settings.Items;
+            foreach (string Id in new[] { "NC1", "NC2", "NC3" })
+            {
+                Items.NcInfoArrayList.Add(new cFILES_Settings.cNcInfo { Id = Id, Enable = Id != "NC2" });
+            }
+            // TYPE1, agent on. Nothing listens here: the ports are only shown.
+            Items.System.AgentStartIpPortNum = 5000;
+            Items.System.AdapterStartIpPortNum = 7000;
+            using (cFormMain Form = new cFormMain(CmnObjs))
+            {
+                ListView List = (ListView)Form.Controls.Find("LV_NcStatus", true)[0];
+                Assert.Equal(new[] { "NC1 5000 7000", "NC3 5002 7002" }, List.Items.Cast<ListViewItem>()
+                    .Select(Row => Row.SubItems[1].Text + " " + Row.SubItems[4].Text + " " + Row.SubItems[5].Text));
+            }
         }
     }
 

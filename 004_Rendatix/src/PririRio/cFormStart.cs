@@ -37,7 +37,7 @@ namespace PririRio
 			// Forces the splash to paint now, because initialization below blocks the UI thread.
 			this.Refresh();
 			IntilaiszeCommonObjects();
-			// A refused second instance has closed this form already.
+			// A refused second instance or a folder that cannot be created has closed this form already.
 			if (IsDisposed) return;
 
 			this.Visible = false;
@@ -137,6 +137,7 @@ namespace PririRio
 				{
 					Dialog.ConfirmDialogPostOption(eCMN_ErrorID.FolderCreateError, CmnObjs.AppInfo.MtConnectFolder);
 					Close();
+					return;
 				}
 			}
 
