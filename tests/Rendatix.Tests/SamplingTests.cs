@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
@@ -6,6 +7,7 @@ using System.Text;
 using System.Threading;
 using System.Xml;
 using CncSim;
+using Rendatix.MtConnect.AgentControl;
 using Rendatix.MtConnect.Common;
 using Rendatix.MtConnect.Files;
 using Rendatix.MtConnect.ManageNcSample;
@@ -15,8 +17,9 @@ namespace Rendatix.Tests
 {
     /// <summary>
     /// R4/R5: Start and Stop as cFormMain joins them (cManageNcSample: Initialze, Submit, NotifyAssert on
-    /// the result, Stop), with the agent off, against CncSim on a free loopback port.
+    /// the result, Stop, then cAgentControl.AllProcessClean), against CncSim on a free loopback port.
     /// </summary>
+    [Collection("cFormMain kills every agent")]
     public class SamplingTests : IDisposable
     {
         readonly string Temp = Path.Combine(Path.GetTempPath(), "PririRioSampling" + Guid.NewGuid().ToString("N"));
@@ -47,7 +50,7 @@ namespace Rendatix.Tests
         }
 
         /// <summary>Start with one NC (macro 500 and D0 published), then one sample submitted.</summary>
-        private void StartAndSubmit(eCMN_AgentMode Mode, int NcPort, Action WhileSampling)
+        private void StartAndSubmit(eCMN_AgentMode Mode, int NcPort, bool AgentEnable, Action WhileSampling)
         {
             cCMN_CmnObjs CmnObjs = new cCMN_CmnObjs();
             string Base = AppDomain.CurrentDomain.BaseDirectory;
@@ -57,8 +60,9 @@ namespace Rendatix.Tests
             CmnObjs.FILES_Configuration.Items.WaitAgentStartUp = 0;
             cFILES_Settings.cItems Items = CmnObjs.FILES_Settings.Items;
             Items.NcInfoArrayList.Add(new cFILES_Settings.cNcInfo { Id = "NC1", NameOrIpAddress = "127.0.0.1", IpPortNum = NcPort });
-            Items.System.AgentEnable = false;
+            Items.System.AgentEnable = AgentEnable;
             Items.System.AgentMode = Mode;
+            Items.System.AgentStartIpPortNum = FreePort();
             Items.System.AdapterStartIpPortNum = AdapterPort;
             Items.MacroList[0] = true;
             Items.Plc_DRegisterList[0] = true;
@@ -82,7 +86,7 @@ namespace Rendatix.Tests
         public void Start_ServesSampledValuesOnTheAdapterPort_Stop_ClosesIt(eCMN_AgentMode Mode, string DeviceFile)
         {
             StringBuilder Lines = new StringBuilder();
-            StartAndSubmit(Mode, CncPort, () =>
+            StartAndSubmit(Mode, CncPort, false, () =>
             {
                 using (TcpClient Agent = new TcpClient("127.0.0.1", AdapterPort))
                 {
@@ -113,9 +117,46 @@ namespace Rendatix.Tests
         }
 
         [Fact]
+        public void StartWithTheAgent_RunsItThroughCmd_AndItsLogGetsTheNcsLines()
+        {
+            // cAgentControl runs "cmd.exe /c RunAgent.bat" (cmd.exe found along PATH) in ..\..\Agent from the current folder.
+            string Program = Path.Combine(Temp, "PririRio"), Agent = Path.Combine(Program, "Agent");
+            string Log = Path.Combine(Temp, "AGENT", "NC1", "agent.log");
+            Directory.CreateDirectory(Agent);
+            Directory.CreateDirectory(Path.Combine(Program, "bin", "Debug"));
+            foreach (string Name in new[] { "agent.exe", "RunAgent.bat", "cmd.exe" })
+            {
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Name), Path.Combine(Agent, Name));
+            }
+            Process.Start("chmod", "+x \"" + Path.Combine(Agent, "cmd.exe") + "\"").WaitForExit();
+            string Current = Environment.CurrentDirectory, SearchPath = Environment.GetEnvironmentVariable("PATH");
+            Environment.CurrentDirectory = Path.Combine(Program, "bin", "Debug");
+            Environment.SetEnvironmentVariable("PATH", Agent + Path.PathSeparator + SearchPath);
+            try
+            {
+                StartAndSubmit(eCMN_AgentMode.TYPE1, CncPort, true, () =>
+                {
+                    for (int i = 0; i < 300 && !(File.Exists(Log) && File.ReadAllText(Log).Contains("|plc_d0000|1234")); i++)
+                    {
+                        Thread.Sleep(100);
+                    }
+                });
+            }
+            finally
+            {
+                Environment.CurrentDirectory = Current;
+                Environment.SetEnvironmentVariable("PATH", SearchPath);
+                Sample.Stop();
+                new cAgentControl(new cCMN_CmnObjs(), Temp).AllProcessClean();
+            }
+            Assert.Contains("|plc_d0000|1234", File.ReadAllText(Log));
+            Assert.Contains("|macro_500|12.5", File.ReadAllText(Log));
+        }
+
+        [Fact]
         public void AnNcOnAClosedPort_GivesCommErrorConnectError()
         {
-            StartAndSubmit(eCMN_AgentMode.TYPE1, FreePort(), () => { });
+            StartAndSubmit(eCMN_AgentMode.TYPE1, FreePort(), false, () => { });
             Sample.Stop();
             Assert.Equal(cCMN_NcSamplingResult.eSummaryResult.CommError, Result.SummaryResult);
             Assert.Equal(Rendatix.BCommLib.Result.ConnectError, Result.BCommResult);

@@ -4,18 +4,30 @@
 // are looked for in the current folder, then along PATH.
 // Windows names a process after its image ("agent" for agent.exe, which cAgentControl kills by
 // name); Mono names every managed process after its runtime. So a managed X.exe is run through a
-// copy of the Mono runtime named X beside it (made on first use).
+// copy of the Mono runtime named X beside it (made on first use). Mono starts this stand-in with the
+// runtime of the program that calls it, under that program's name: it goes on in the same process
+// (exec) in such a copy named cmd.
 using System;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using System.Runtime.InteropServices;
 
 namespace CmdStandIn
 {
     public static class Program
     {
+        [DllImport("libc")]
+        static extern int execv(string path, string[] argv);
+
         public static int Main(string[] args)
         {
+            if (Environment.OSVersion.Platform == PlatformID.Unix && Path.GetFileName(Process.GetCurrentProcess().MainModule.FileName) != "cmd")
+            {
+                string self = typeof(Program).Assembly.Location, image = Image(self);
+                execv(image, new[] { image, self }.Concat(args).Concat(new string[] { null }).ToArray());
+            }
+
             int c = Array.FindIndex(args, a => a.Equals("/c", StringComparison.OrdinalIgnoreCase));
             if (c < 0 || c + 1 >= args.Length)
             {
@@ -56,18 +68,8 @@ namespace CmdStandIn
         {
             if (Environment.OSVersion.Platform == PlatformID.Unix && path.EndsWith(".exe", StringComparison.OrdinalIgnoreCase))
             {
-                string image = path.Substring(0, path.Length - 4);
-                if (!File.Exists(image))
-                {
-                    // Copied under a private name, then renamed: agents started side by side
-                    // never run a half-written copy.
-                    string part = image + "." + Process.GetCurrentProcess().Id;
-                    File.Copy(Process.GetCurrentProcess().MainModule.FileName, part);
-                    try { File.Move(part, image); }
-                    catch (IOException) { File.Delete(part); }
-                }
                 arguments = Quote(path) + " " + arguments;
-                path = image;
+                path = Image(path);
             }
             var info = new ProcessStartInfo(path, arguments) { UseShellExecute = false };
             using (Process p = Process.Start(info))
@@ -75,6 +77,22 @@ namespace CmdStandIn
                 p.WaitForExit();
                 return p.ExitCode;
             }
+        }
+
+        /// <summary>The copy of the runtime named after the managed X.exe at path: X beside it.</summary>
+        static string Image(string path)
+        {
+            string image = path.Substring(0, path.Length - 4);
+            if (!File.Exists(image))
+            {
+                // Copied under a private name, then renamed: programs started side by side
+                // never run a half-written copy.
+                string part = image + "." + Process.GetCurrentProcess().Id;
+                File.Copy(Process.GetCurrentProcess().MainModule.FileName, part);
+                try { File.Move(part, image); }
+                catch (IOException) { File.Delete(part); }
+            }
+            return image;
         }
 
         static string Find(string name)
