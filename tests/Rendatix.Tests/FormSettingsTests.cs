@@ -20,7 +20,7 @@ namespace Rendatix.Tests
         readonly Queue<string[]> Inputs = new Queue<string[]>();
         readonly List<string> Messages = new List<string>();
 
-        T Driven<T>(Func<T> run)
+        void Driven(Action run)
         {
             Timer tmr = new Timer { Interval = 200 };
             tmr.Tick += (s, e) =>
@@ -48,8 +48,16 @@ namespace Rendatix.Tests
                 }
             };
             tmr.Start();
-            try { return run(); }
+            try { run(); }
             finally { tmr.Dispose(); }
+        }
+
+        // The form is shown, as a button only clicks on a visible form.
+        static void Click(cFormSettings form, string button, int row = -1)
+        {
+            form.Show();
+            if (row >= 0) ((ListView)form.Controls.Find("LV_NcInfo", true)[0]).Items[row].Selected = true;
+            ((Button)form.Controls.Find(button, true)[0]).PerformClick();
         }
 
         public void Dispose() => Directory.Delete(Dir, true);
@@ -79,17 +87,17 @@ namespace Rendatix.Tests
             form.Controls.Find("Tbox_AdapterStartIpPortNum", true)[0].Text = "7000";
             ((CheckedListBox)form.Controls.Find("Clbox_Macro", true)[0]).SetItemChecked(3, true);
 
-            bool saved = Driven(() =>
+            Driven(() =>
             {
-                for (int i = 0; i < 3; i++) form.NcInfoEdit(eEditMode.Add, -1);
+                for (int i = 0; i < 3; i++) Click(form, "Btn_Add");
                 // Edit keeps the Id: the entry is not a duplicate of itself.
-                Assert.Equal(eEditResult.Complete, form.NcInfoEdit(eEditMode.Edit, 0));
-                form.NcInfoMove(2, -1);
-                form.NcInfoDelete(2);
-                return form.SaveSettings();
+                Click(form, "Btn_Edit", 0);
+                Click(form, "Btn_Up", 2);
+                Click(form, "Btn_Delete", 2);
+                Click(form, "Btn_Save");
             });
 
-            Assert.True(saved);
+            Assert.True(form.IsDisposed);
             Assert.Single(Messages);
             cFILES_Settings file = new cFILES_Settings();
             Assert.True(file.Load(CmnObjs.AppInfo.FILES_Settings_FN));
@@ -110,10 +118,10 @@ namespace Rendatix.Tests
             Inputs.Enqueue(new[] { "NC1", "b", "10001" });
             Inputs.Enqueue(null);
 
-            Assert.Equal(eEditResult.Quit, Driven(() => form.NcInfoEdit(eEditMode.Add, -1)));
+            Driven(() => Click(form, "Btn_Add"));
 
             Assert.Contains("[1008]", Assert.Single(Messages));
-            Assert.True(form.SaveSettings());
+            Click(form, "Btn_Save");
             cFILES_Settings file = new cFILES_Settings();
             Assert.True(file.Load(CmnObjs.AppInfo.FILES_Settings_FN));
             Assert.Equal(new[] { "NC1" }, Ids(file));
@@ -126,8 +134,10 @@ namespace Rendatix.Tests
             cFormSettings form = new cFormSettings(CmnObjs);
             form.Controls.Find("Tbox_AgentStartIpPortNum", true)[0].Text = "0";
 
-            Assert.False(Driven(() => form.SaveSettings()));
+            Driven(() => Click(form, "Btn_Save"));
 
+            Assert.False(form.IsDisposed);
+            form.Dispose();
             Assert.Contains("[1011]", Assert.Single(Messages));
             Assert.False(File.Exists(CmnObjs.AppInfo.FILES_Settings_FN));
         }

@@ -141,7 +141,7 @@ namespace Rendatix.MtConnect.FormSettings
         /// <summary>
         /// Add / AddCopy / Edit。編集画面には写しを渡し、Complete の時だけ一覧へ反映する
         /// </summary>
-        public eEditResult NcInfoEdit(eEditMode Mode, int Idx)
+        private eEditResult NcInfoEdit(eEditMode Mode, int Idx)
         {
             if ((Mode != eEditMode.Add) && ((Idx < 0) || (NcInfoArrayList.Count <= Idx)))
             {
@@ -196,7 +196,7 @@ namespace Rendatix.MtConnect.FormSettings
             return Result;
         }
 
-        public void NcInfoDelete(int Idx)
+        private void NcInfoDelete(int Idx)
         {
             if ((Idx < 0) || (NcInfoArrayList.Count <= Idx))
             {
@@ -216,7 +216,7 @@ namespace Rendatix.MtConnect.FormSettings
         /// <summary>
         /// Offset -1 で上へ、+1 で下へ
         /// </summary>
-        public void NcInfoMove(int Idx, int Offset)
+        private void NcInfoMove(int Idx, int Offset)
         {
             int DstIdx = Idx + Offset;
             if ((Idx < 0) || (NcInfoArrayList.Count <= Idx) || (DstIdx < 0) || (NcInfoArrayList.Count <= DstIdx))
@@ -234,7 +234,7 @@ namespace Rendatix.MtConnect.FormSettings
         /// <summary>
         /// 入力をチェックし、すべて正しい時だけ FILES_Settings へ書き戻して保存する
         /// </summary>
-        public bool SaveSettings()
+        private bool SaveSettings()
         {
             cFILES_Settings.cSystem wSystem = new cFILES_Settings.cSystem(CmnObjs.FILES_Settings.Items.System);
 
