@@ -19,7 +19,6 @@ namespace Rendatix.Tests
     /// R4/R5: Start and Stop as cFormMain joins them (cManageNcSample: Initialze, Submit, NotifyAssert on
     /// the result, Stop, then cAgentControl.AllProcessClean), against CncSim on a free loopback port.
     /// </summary>
-    [Collection("cFormMain kills every agent")]
     public class SamplingTests : IDisposable
     {
         readonly string Temp = Path.Combine(Path.GetTempPath(), "PririRioSampling" + Guid.NewGuid().ToString("N"));

@@ -9,6 +9,10 @@ using Rendatix.MtConnect.Files;
 using Rendatix.MtConnect.FormMain;
 using Xunit;
 
+// One test at a time: Mono's drawing library is not safe for windows on several threads at once, and
+// cFormMain kills every process named agent.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace Rendatix.Tests
 {
     /// <summary>
@@ -17,7 +21,6 @@ namespace Rendatix.Tests
     /// dialog symbols: the message dialogs then fail to open, which cCMN_Dialog passes over, so the start
     /// runs through unattended. The test ends the program once the start has done its work.
     /// </summary>
-    [Collection("cFormMain kills every agent")]
     public class StartTests : IDisposable
     {
         readonly string Temp = Path.Combine(Path.GetTempPath(), "PririRioStart" + Guid.NewGuid().ToString("N"));
@@ -166,7 +169,6 @@ namespace Rendatix.Tests
     }
 
     /// <summary>R2: the main window's status list, as cFormMain fills it from the settings.</summary>
-    [Collection("cFormMain kills every agent")]
     public class MainWindowTests
     {
         [Fact]
