@@ -112,9 +112,7 @@ Public Class S7BackupWindowTests
         Dim selection As New TaskBlockSelection With {.SelectedTask = NewTask()}
         Using Host(selection)
             selection.ToolStripButtonRefresh.PerformClick()
-            Do Until selection.ToolStripButtonRefresh.Enabled
-                Application.DoEvents()
-            Loop
+            WaitUntil(Function() selection.ToolStripButtonRefresh.Enabled)
             Assert.Contains("FC10", Names(selection.ListViewOnlineBlocks))
             For Each item As ListViewItem In selection.ListViewOnlineBlocks.Items
                 item.Selected = item.Text = "FC10" OrElse item.Text = "DB1"
