@@ -104,6 +104,14 @@ Public Class S7BackupLibraryTests
     End Sub
 
     <Fact>
+    Public Sub FileNamedWithBracesThatFailsToLoadThrowsTheCause()
+        Dim name = Path.Combine(Path.GetTempPath, "bad{1}" & Guid.NewGuid.ToString & ".s7bak")
+        IO.File.WriteAllText(name, "<Complex name='S7Backup'><Properties><Simple name='FileVersion' value='4.0.0.0'/><Complex name='PLCConnection'><Properties><Simple name='CpuRack' value='zz'/></Properties></Complex></Properties></Complex>")
+        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() S7BackupFile.LoadNew(name))
+        Assert.Contains("zz", ex.Message)
+    End Sub
+
+    <Fact>
     Public Sub ScannerFindsTheStandInOnLoopback()
         Dim settings As New S7ReachablePLCScannerSettings With {.Port = _Sim.Port}
         For Each nic In S7ReachablePLCScanner.GetAvailableNiCs.Where(Function(n) n.NetworkInterfaceType <> NetworkInterfaceType.Loopback)

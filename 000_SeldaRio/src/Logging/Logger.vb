@@ -54,7 +54,11 @@ Namespace Logging
                 If message Is Nothing Then message = ex.Message Else args = {ex.Message}
             End If
             If args IsNot Nothing AndAlso args.Length > 0 Then
-                message = String.Format(message, args)
+                Try
+                    message = String.Format(message, args)
+                Catch fe As FormatException
+                    ' A message that is not a format string is written as it is.
+                End Try
             End If
             If ex IsNot Nothing Then message &= Environment.NewLine & ex.ToString
             Trace.WriteLine(Name & ": " & message, level.ToString)
