@@ -111,6 +111,7 @@ Public Class S7BackupFile
     Public Sub Load()
         Dim newFile As S7BackupFile = LoadNew(FileName)
         Tools.ObjectTools.CopyPropertiesTo(Of S7BackupFile, S7BackupFile)(newFile, Me)
+        ResetIsDirty()
     End Sub
 
 

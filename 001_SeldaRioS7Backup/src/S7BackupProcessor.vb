@@ -226,12 +226,13 @@ Public Class S7BackupProcessor
     ''' <keywords>Uploads all Blocks From PLC</keywords>
     Public Sub UploadAll()
         ' Errors are stored in Exception and State instead of being thrown, so callers check those
-        ' after the call. Progress is forced to 100 even on failure.
+        ' after the call; only a call made while a run is active throws, and leaves that run alone.
+        ' Progress is forced to 100 even on failure.
+        If isRunning Then
+            Log.Warning("Started upload again while processor was already running")
+            Throw New InvalidOperationException("Task-list is still Running. Cannot Restart if it is already started")
+        End If
         Try
-            If isRunning Then
-                Log.Warning("Started upload again while processor was already running")
-                Throw New InvalidOperationException("Task-list is still Running. Cannot Restart if it is already started")
-            End If
 
             Dim Blocks = GetOnlineBlockList()
             Upload(Blocks)
@@ -309,11 +310,11 @@ Public Class S7BackupProcessor
 
     Public Sub Upload(ByVal Blocks As IEnumerable(Of S7Data))
 
+        If isRunning Then
+            Log.Warning("Started upload again while processor was already running")
+            Throw New InvalidOperationException("Task-list is still Running. Cannot Restart if it is already started")
+        End If
         Try
-            If isRunning Then
-                Log.Warning("Started upload again while processor was already running")
-                Throw New InvalidOperationException("Task-list is still Running. Cannot Restart if it is already started")
-            End If
             Log.Debug("Start uploading")
             ' State becomes Running before connecting, so a second call made while connecting is
             ' rejected.
@@ -347,6 +348,7 @@ Public Class S7BackupProcessor
                     ' finishes first. On abort, the blocks uploaded so far are still merged into
                     ' the backup before returning, and the Finally block still runs.
                     If CanAbort() Then
+                        _PLCConnection.Disconnect()
                         ' Union keeps the uploaded blocks and adds only the blocks of the file not
                         ' equal to one of them, so running a backup again does not list a block
                         ' twice and takes its new data.
@@ -404,16 +406,18 @@ Public Class S7BackupProcessor
             ProgressPercent = 100
             _SpeedCalcTime.Stop()
             _ElapsedTime.Stop()
+            ' Worked out once more at the end, so a run shorter than the timer's second does not show 0.
+            _SpeedCalcTime_Elapsed(Nothing, Nothing)
             CurrentBlock = Nothing
         End Try
     End Sub
 
     Public Sub DownloadAll()
+        If isRunning Then
+            Log.Warning("Started download again while processor was already running")
+            Throw New InvalidOperationException("Task-list is still Running. Cannot Restart if it is already started")
+        End If
         Try
-            If isRunning Then
-                Log.Warning("Started download again while processor was already running")
-                Throw New InvalidOperationException("Task-list is still Running. Cannot Restart if it is already started")
-            End If
             Download(_BackupFile.BackupData.Blocks)
         Catch ex As Exception
             Log.Error(ex)
@@ -426,11 +430,11 @@ Public Class S7BackupProcessor
 
 
     Public Sub Download(ByVal Blocks As IEnumerable(Of S7Data))
+        If isRunning Then
+            Log.Warning("Started download again while processor was already running")
+            Throw New InvalidOperationException("Task-list is still Running. Cannot Restart if it is already started")
+        End If
         Try
-            If isRunning Then
-                Log.Warning("Started download again while processor was already running")
-                Throw New InvalidOperationException("Task-list is still Running. Cannot Restart if it is already started")
-            End If
             Log.Debug("Start downloading")
             State = RunningState.Running
             RaiseEvent ProcessingStarted(Me, EventArgs.Empty)
@@ -458,6 +462,7 @@ Public Class S7BackupProcessor
                     ' An aborted download leaves the backup file unchanged; the blocks already
                     ' written stay on the controller.
                     If CanAbort() Then
+                        _PLCConnection.Disconnect()
                         State = RunningState.Aborted
                         ProgressPercent = 100
                         Log.Debug("Backup Aborted")
@@ -506,6 +511,8 @@ Public Class S7BackupProcessor
             ProgressPercent = 100
             _SpeedCalcTime.Stop()
             _ElapsedTime.Stop()
+            ' Worked out once more at the end, so a run shorter than the timer's second does not show 0.
+            _SpeedCalcTime_Elapsed(Nothing, Nothing)
             CurrentBlock = Nothing
         End Try
     End Sub

@@ -130,14 +130,6 @@ Module Main
             Backup.PLCConnection.CpuSlot = SlotArg.Value
             Backup.PLCConnection.CpuRack = RackArg.Value
 
-            If CommentArg.WasPresent = True Then
-                Backup.BackupData.Comment = CommentArg.Value
-            End If
-
-            If PlcNameArg.WasPresent = True Then
-                Backup.PLCConnection.ConnectionName = PlcNameArg.Value
-            End If
-
             ' When several connection arguments are given, ConfigFile wins over Tcp, and Tcp wins
             ' over Mpi. No error is raised for the others.
             If ConfigFileArg.WasPresent Then
@@ -152,8 +144,16 @@ Module Main
                 Backup.PLCConnection.ConnectionType = LibNodaveConnectionTypes.MPI_über_Serial_Adapter
                 Backup.PLCConnection.CpuMpi = MpiArg.Value
                 ' PortArg is shared between both modes. For Tcp it holds the TCP port, and for Mpi
-                ' it holds the COM port name, so the same default applies to both.
-                Backup.PLCConnection.ComPort = PortArg.Value
+                ' it holds the COM port name, so without it Mpi takes COM1 and not the TCP default.
+                Backup.PLCConnection.ComPort = If(PortArg.WasPresent, PortArg.Value, "COM1")
+            End If
+
+            If CommentArg.WasPresent = True Then
+                Backup.BackupData.Comment = CommentArg.Value
+            End If
+
+            If PlcNameArg.WasPresent = True Then
+                Backup.PLCConnection.ConnectionName = PlcNameArg.Value
             End If
 
             Dim Processor As New S7BackupProcessor(Backup)

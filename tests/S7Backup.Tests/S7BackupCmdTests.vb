@@ -53,8 +53,10 @@ Public Class S7BackupCmdTests
         ' The connection is taken from the file just written.
         Dim dest = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".s7bak")
         Dim source = Upload("OB1").FileName
-        Assert.Equal(0, Run(String.Format("-ConfigFile={0} -U -Blocks=FC2 -DestFile={1}", source, dest)))
-        Assert.Equal({"FC2", "OB1"}, S7BackupFile.LoadNew(dest).BackupData.Blocks.Select(Function(b) b.ShortName))
+        Assert.Equal(0, Run(String.Format("-ConfigFile={0} -U -Blocks=FC2 -DestFile={1} -Comment=again -PlcName=Line2", source, dest)))
+        Dim again = S7BackupFile.LoadNew(dest)
+        Assert.Equal({"FC2", "OB1"}, again.BackupData.Blocks.Select(Function(b) b.ShortName))
+        Assert.Equal({"again", "Line2"}, {again.BackupData.Comment, again.PLCConnection.ConnectionName})
     End Sub
 
     <Fact>
@@ -66,6 +68,10 @@ Public Class S7BackupCmdTests
         Assert.Equal(LibNodaveConnectionTypes.MPI_über_Serial_Adapter, file.PLCConnection.ConnectionType)
         Assert.Equal(2, file.PLCConnection.CpuMpi)
         Assert.Equal("COM1", file.PLCConnection.ComPort)
+
+        ' Without -Port the adapter is taken on COM1.
+        Assert.Equal(0, Run("-Mpi=2 -Upload -Blocks=FC1 -DestFile=" & dest, mpiAdapter:="127.0.0.1:" & _Sim.Port))
+        Assert.Equal("COM1", S7BackupFile.LoadNew(dest).PLCConnection.ComPort)
     End Sub
 
     <Theory>

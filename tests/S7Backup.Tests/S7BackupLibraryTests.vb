@@ -31,6 +31,7 @@ Public Class S7BackupLibraryTests
         Dim processor As New S7BackupProcessor(file)
         processor.UploadAll()
         Assert.True(file.isDirty)
+        Assert.True(processor.ProcessedBytesPerSecond > 0)
         Dim name = TempFile()
         file.Save(name)
         Assert.Equal(name, file.FileName)
@@ -38,6 +39,8 @@ Public Class S7BackupLibraryTests
         Dim loaded = S7BackupFile.LoadNew(name)
         Assert.Equal(file.BackupData.Blocks.Select(Function(b) b.Data), loaded.BackupData.Blocks.Select(Function(b) b.Data))
         Assert.False(loaded.isDirty)
+        file.Load()
+        Assert.False(file.isDirty)
     End Sub
 
     <Fact>
@@ -56,6 +59,7 @@ Public Class S7BackupLibraryTests
         Assert.Contains("DB9", processor.Exception.Message)
 
         processor.Upload({New S7MarkerData(0, 4)})
+        Assert.Equal(4, processor.ProcessedBytes)
         Assert.Equal(2, file.BackupData.Blocks.Count)
         Assert.Equal(99, Convert.FromBase64String(file.BackupData.Blocks(0).Data)(3))
     End Sub
@@ -68,6 +72,25 @@ Public Class S7BackupLibraryTests
         processor.Upload({New S7CodeBlockData(1, PLCBlockType.FC), New S7CodeBlockData(1, PLCBlockType.OB)})
         Assert.Equal(S7BackupProcessor.RunningState.Aborted, processor.State)
         Assert.Equal({"FC1"}, file.BackupData.Blocks.Select(Function(b) b.ShortName))
+        Assert.False(processor.PLCConnection.Connected)
+
+        processor.Download({file.BackupData.Blocks(0), file.BackupData.Blocks(0)})
+        Assert.Equal(S7BackupProcessor.RunningState.Aborted, processor.State)
+        Assert.False(processor.PLCConnection.Connected)
+    End Sub
+
+    <Fact>
+    Public Sub RunStartedWhileRunningIsRefusedAndTheRunGoesOn()
+        Dim file = NewFile()
+        Dim processor As New S7BackupProcessor(file)
+        Dim first As New S7CodeBlockData(1, PLCBlockType.FC)
+        Dim refused As New List(Of Exception)
+        AddHandler processor.BlockBegin, Sub(s, e) If e.S7Data Is first Then refused.AddRange({Record.Exception(Sub() processor.Upload({New S7CodeBlockData(1, PLCBlockType.OB)})), Record.Exception(Sub() processor.DownloadAll())})
+        processor.Upload({first, New S7CodeBlockData(2, PLCBlockType.FC)})
+        Assert.Equal(2, refused.OfType(Of InvalidOperationException).Count)
+        Assert.Equal(S7BackupProcessor.RunningState.Completed, processor.State)
+        Assert.Null(processor.Exception)
+        Assert.Equal({"FC1", "FC2"}, file.BackupData.Blocks.Select(Function(b) b.ShortName))
     End Sub
 
     <Fact>
