@@ -4,6 +4,7 @@ using System.Net;
 using System.Net.Sockets;
 using System.Runtime.CompilerServices;
 using System.Text;
+using System.Threading.Tasks;
 using CncSim;
 using Rendatix.BCommLib;
 using Xunit;
@@ -57,6 +58,30 @@ namespace Rendatix.Tests
             other.Config(Device.Network, "127.0.0.1", port, Work);
             Assert.Equal(Result.ConnectError, other.Open());
             Assert.Equal(Result.NotOpend, other.Receive("PANEL", new MemoryStream(), ref cause));
+        }
+
+        [Fact]
+        public void B2_AReplyWithBytesBeforeItsStartMark_IsTaken()
+        {
+            // A connection to CncSim that gets a line end ahead of the reply.
+            TcpListener nc = new TcpListener(IPAddress.Loopback, 0);
+            nc.Start();
+            Task.Run(() =>
+            {
+                using (TcpClient client = nc.AcceptTcpClient())
+                using (TcpClient sim = new TcpClient("127.0.0.1", Cnc.Port))
+                {
+                    client.GetStream().Write(new byte[] { 13, 10 }, 0, 2);
+                    sim.GetStream().CopyToAsync(client.GetStream());
+                    client.GetStream().CopyTo(sim.GetStream());
+                }
+            });
+            Lib other = new Lib();
+            other.Config(Device.Network, "127.0.0.1", ((IPEndPoint)nc.LocalEndpoint).Port, Work);
+            Assert.Equal(Result.OK, other.Open());
+            Assert.Equal("K01,2\r\n", Text(ms => other.Receive("PANEL", ms, ref cause)));
+            other.Close();
+            nc.Stop();
         }
 
         [Fact]
@@ -124,6 +149,9 @@ namespace Rendatix.Tests
             Assert.Equal(Result.OK, lib.CncRdzofs(2, -1, ref back, ref cause));
             Assert.Equal(z.data, back.data);
             Assert.Equal(-120.5, lib.CncRdzofs2()[1]);
+            double[] xyz = new double[3];
+            Assert.Equal(0, lib.CncRdzofs3(ref xyz));
+            Assert.Equal(-120.5, xyz[1]);
             Assert.Equal(Result.OK, lib.CncWrmacro(510, 7.25, false, ref cause));
             Lib.ODBM m = new Lib.ODBM();
             Assert.Equal(Result.OK, lib.CncRdmacro(510, ref m, ref cause));

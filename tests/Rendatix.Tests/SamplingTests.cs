@@ -9,6 +9,7 @@ using System.Xml;
 using CncSim;
 using Rendatix.MtConnect.AgentControl;
 using Rendatix.MtConnect.Common;
+using Rendatix.MtConnect.DataCollector;
 using Rendatix.MtConnect.Files;
 using Rendatix.MtConnect.ManageNcSample;
 using Xunit;
@@ -150,6 +151,29 @@ namespace Rendatix.Tests
             }
             Assert.Contains("|plc_d0000|1234", File.ReadAllText(Log));
             Assert.Contains("|macro_500|12.5", File.ReadAllText(Log));
+        }
+
+        [Theory]
+        [InlineData("ALARM")]
+        [InlineData("PLCDAT")]
+        [InlineData("IO")]
+        [InlineData("PDSP")]
+        [InlineData("WKCNTR")]
+        [InlineData("MCRSDD")]
+        [InlineData("PRD3")]
+        [InlineData("PANEL")]
+        public void AFileTheNcLacksForAPass_IsSampledAtTheNext(string Name)
+        {
+            // The NC answers 02 (no such file) in one pass and has the file again in the next, as cAdapterControl's passes run.
+            string Served = Path.Combine(Cnc.Root, Name);
+            File.Move(Served, Served + ".kept");
+            cDCOL_DataCollector Collector = new cDCOL_DataCollector(new cDCOL_DataCollector.cConfig("127.0.0.1", CncPort, 10000, Directory.CreateDirectory(Temp).FullName), 1);
+            Assert.Equal(cCMN_NcSamplingResult.eSummaryResult.OK, Collector.Connect().SummaryResult);
+            Assert.NotEqual(cCMN_NcSamplingResult.eSummaryResult.OK, Collector.Receive().SummaryResult);
+            File.Move(Served + ".kept", Served);
+            Assert.Equal(cCMN_NcSamplingResult.eSummaryResult.OK, Collector.Connect().SummaryResult);
+            Assert.Equal(cCMN_NcSamplingResult.eSummaryResult.OK, Collector.Receive().SummaryResult);
+            Collector.Disconnect();
         }
 
         [Fact]

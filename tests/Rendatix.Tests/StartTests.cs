@@ -76,6 +76,16 @@ namespace Rendatix.Tests
             Assert.Equal(2, Directory.GetDirectories(Temp).Length);
         }
 
+        [Fact]
+        public void MalformedConfiguration_IsWrittenAgainWithDefaults()
+        {
+            string ConfigFile = Path.Combine(App, "PririRio.configs");
+            File.WriteAllText(ConfigFile, "<cItems>");
+            Start(() => Directory.GetDirectories(Temp).Length == 2);
+
+            Assert.True(new cFILES_Configuration().Load(ConfigFile));
+        }
+
         [Theory]
         [InlineData(eCMN_AgentMode.TYPE1)]
         [InlineData(eCMN_AgentMode.TYPE2)]

@@ -401,12 +401,12 @@ namespace Rendatix.BComm
         private Result ResponseCheckHeader(ref int rc)
         {
             // Compares "%R" with the first two bytes of the stored response, read from the start
-            // of the stream.
+            // mark on, as bytes before it are stored too.
             byte[] hdr = AscEnc.GetBytes(Mark + ResponseID);
             char[] tmp = new char[2];
 
             // １文字目と２文字目を確認
-            this.ResponsePacket.ResponseStream.Seek(0, SeekOrigin.Begin);
+            this.ResponsePacket.ResponseStream.Seek(this.ResponsePacket.StartMarkPos, SeekOrigin.Begin);
             for (int i = 0; i < hdr.Length; i++)
             {
                 if (hdr[i] != Convert.ToByte(this.ResponsePacket.ResponseStream.ReadByte()))

@@ -1272,9 +1272,8 @@ namespace Rendatix.BCommLib
             data[0] = IODBZOFS.data[0];
             data[1] = IODBZOFS.data[1];
             data[2] = IODBZOFS.data[2];
-            // The success path also returns a negative code, -6, which is distinct from the
-            // failure codes -1 to -5.
-            return (-6);
+            // Success returns 0, distinct from the failure codes -1 to -5.
+            return (0);
         }
 
         /// <summary>

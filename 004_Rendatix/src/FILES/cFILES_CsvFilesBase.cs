@@ -30,8 +30,7 @@ namespace Rendatix.FILES
 
             try
             {
-                // The parser is kept in a field and is closed only on success, so after an
-                // exception the file handle stays open until the parser is collected.
+                // The parser is kept in a field; it is closed after an exception as well.
                 tfp = new TextFieldParser(FileName, System.Text.Encoding.GetEncoding("shift_jis"));
                 tfp.Delimiters = new string[] { "," };
                 DestAryList.Clear();
@@ -44,6 +43,7 @@ namespace Rendatix.FILES
             }
             catch
             {
+                if (tfp != null) tfp.Close();
                 ret = false;
             }
             return ret;

@@ -306,6 +306,7 @@ namespace Rendatix.MtConnect.DataCollector
 			//           " 99011 ?NC I/O ERR"
 
 			if (br != Rendatix.BCommLib.Result.OK) {
+				fs.Close();
 				cns = new cCMN_NcSamplingResult(cCMN_NcSamplingResult.eSummaryResult.CommError, "ALARM", br, nc_err_num);
 				return cns;
 			}
@@ -370,6 +371,7 @@ namespace Rendatix.MtConnect.DataCollector
 			//           " 99011 ?NC I/O ERR"
 
 			if (br != Rendatix.BCommLib.Result.OK) {
+				fs.Close();
 				cns = new cCMN_NcSamplingResult(cCMN_NcSamplingResult.eSummaryResult.CommError, "PLCDAT", br, nc_err_num);
 				return cns;
 			}
@@ -492,6 +494,7 @@ namespace Rendatix.MtConnect.DataCollector
 			//           " 99011 ?NC I/O ERR"
 
 			if (br != Rendatix.BCommLib.Result.OK) {
+				fs.Close();
 				cns = new cCMN_NcSamplingResult(cCMN_NcSamplingResult.eSummaryResult.CommError, "IO", br, nc_err_num);
 				return cns;
 			}
@@ -612,6 +615,7 @@ namespace Rendatix.MtConnect.DataCollector
 			//           " 99011 ?NC I/O ERR"
 
 			if (br != Rendatix.BCommLib.Result.OK) {
+				fs.Close();
 				cns = new cCMN_NcSamplingResult(cCMN_NcSamplingResult.eSummaryResult.CommError, "PDSP", br, nc_err_num);
 				return cns;
 			}
@@ -697,6 +701,7 @@ namespace Rendatix.MtConnect.DataCollector
 			//           " 99011 ?NC I/O ERR"
 
 			if (br != Rendatix.BCommLib.Result.OK) {
+				fs.Close();
 				// Unlike most steps, a communication error here reports no command name, only the
 				// library result and the NC error number.
 				cns = new cCMN_NcSamplingResult(cCMN_NcSamplingResult.eSummaryResult.CommError, String.Empty, br, nc_err_num);
@@ -837,6 +842,7 @@ namespace Rendatix.MtConnect.DataCollector
 			//           " 99011 ?NC I/O ERR"
 
 			if (br != Rendatix.BCommLib.Result.OK) {
+				fs.Close();
 				cns = new cCMN_NcSamplingResult(cCMN_NcSamplingResult.eSummaryResult.CommError, String.Empty, br, nc_err_num);
 				return cns;
 			}
@@ -926,7 +932,7 @@ namespace Rendatix.MtConnect.DataCollector
                         ok_if = false;
                         err_fld = "CurrUnit";
                     } else {
-                        //メトリック１、インチ０
+                        //インチ１、メトリック０
                         if (macro_i_unit == 1) {
                             this.SYSC99_Unit = eCMN_Unit.INCH;
                         } else {
@@ -994,6 +1000,7 @@ namespace Rendatix.MtConnect.DataCollector
             //           " 99011 ?NC I/O ERR"
 
             if (br != Rendatix.BCommLib.Result.OK) {
+                fs.Close();
                 cns = new cCMN_NcSamplingResult(cCMN_NcSamplingResult.eSummaryResult.CommError, "PRD3", br, nc_err_num);
                 return cns;
             }
@@ -1058,6 +1065,7 @@ namespace Rendatix.MtConnect.DataCollector
 			//           " 99011 ?NC I/O ERR"
 
 			if (br != Rendatix.BCommLib.Result.OK) {
+				fs.Close();
 				cns = new cCMN_NcSamplingResult(cCMN_NcSamplingResult.eSummaryResult.CommError, "PANEL", br, nc_err_num);
 				return cns;
 			}

@@ -53,6 +53,7 @@ namespace Rendatix.MtConnect.Files
             }
             catch 
             {
+                if (tfp != null) tfp.Close();
                 sts = false;
             }
 

@@ -17,7 +17,7 @@ namespace Rendatix.MtConnect.Files
             BinaryReader r = null;
             try
             {
-                fs = new FileStream(FileName, FileMode.Open);
+                fs = new FileStream(FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite);
                 FileSize = (int)fs.Length;
 
                 // Files larger than the 5120-byte buffer are rejected; shorter files leave the

@@ -13,16 +13,17 @@ namespace Rendatix.MtConnect.Files
         /// </summary>
         protected object Load_XML_File(string FileName, object Obj)
         {
+            System.IO.FileStream fs = null;
             try
             {
-                // If Deserialize throws, fs is not closed here.
-                System.IO.FileStream fs = new System.IO.FileStream(FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+                fs = new System.IO.FileStream(FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read);
                 System.Xml.Serialization.XmlSerializer serializer = new System.Xml.Serialization.XmlSerializer(Obj.GetType());
                 Obj = serializer.Deserialize(fs);
                 fs.Close();
             }
             catch
             {
+                if (fs != null) fs.Close();
                 throw new Exception("");
             }
             return Obj;
