@@ -96,9 +96,12 @@ namespace Rendatix.BComm
         /// <returns></returns>
         public override Result Close()
         {
-            // Assumes Open was called; Port is created only there.
-            this.Port.Close();
-            this.Port.Dispose();
+            // Port is created only in Open, and not when Open failed on the port name.
+            if (this.Port != null)
+            {
+                this.Port.Close();
+                this.Port.Dispose();
+            }
 
             return Result.OK;
         }

@@ -145,9 +145,10 @@ namespace Rendatix.FILES
                     // fields.
                     if (pos < Ary.Length)
                     {
+                        Ary = (String[])Ary.Clone();
                         Ary[pos] = val;
-                        // The array is changed in place, so any other list holding the same array
-                        // reference, such as the source after CopyAll, sees the change too.
+                        // A copy of the row is changed, so any other list holding the same array
+                        // reference, such as the source after CopyAll, keeps the loaded values.
                         DstAryList[Index] = Ary;
                         break;
                     }

@@ -27,8 +27,8 @@ namespace Rendatix.FILES
 		}
 		
 		/// <summary>
-		/// Copies row references only, so later in-place edits through DestArrayList also change
-		/// OriginalArrayList.
+		/// Copies row references only; SetFiledValue edits a copy of a row, so OriginalArrayList
+		/// keeps the loaded values.
 		/// </summary>
 		public void CopyAll()
 		{
@@ -84,8 +84,8 @@ namespace Rendatix.FILES
 				}
 				else
 				{
-					null_val = false;
 					val=double.Parse(macVal);
+					null_val = false;
 				}
 			}
 			catch

@@ -61,8 +61,8 @@ namespace Rendatix.FILES
                 }
                 else
                 {
-                    null_val = false;
                     val = double.Parse(macVal);
+                    null_val = false;
                 }
             }
             catch

@@ -253,8 +253,8 @@ namespace PririRio
 		}
 
 		/// <summary>
-		/// Deletes files, then the direct subfolders, then the folder itself; a subfolder that
-		/// still has contents makes Directory.Delete throw, which the callers swallow.
+		/// Deletes files, then each subfolder with all it holds, then the folder itself; a file
+		/// that cannot be deleted makes this throw, which the callers swallow.
 		/// </summary>
 		void DirectoryDeleteAll(string targetDirectoryPath)
 		{
@@ -277,7 +277,7 @@ namespace PririRio
 			string[] directoryPaths = Directory.GetDirectories(targetDirectoryPath);
 			foreach (string directoryPath in directoryPaths)
 			{
-				Directory.Delete(directoryPath);   // フォルダを削除
+				DirectoryDeleteAll(directoryPath);   // フォルダを削除
 			}
 			//中のファイル,ディレクトリがなくなったらフォルダを削除
 			Directory.Delete(targetDirectoryPath, false);

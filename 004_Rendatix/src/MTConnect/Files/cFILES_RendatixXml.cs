@@ -176,7 +176,10 @@ namespace Rendatix.MtConnect.Files
                                 // Flush so the memory stream holds every buffered line before
                                 // CreateDeviceDef rewinds and reads it.
                                 sw2.Flush();
-                                CreateDeviceDef(NcInfoArrayList, sw, ms);
+                                if (CreateDeviceDef(NcInfoArrayList, sw, ms) == false)
+                                {
+                                    exclamation = true;
+                                }
                                 flgDeviceBlock = false;
                                 break;
                             default:

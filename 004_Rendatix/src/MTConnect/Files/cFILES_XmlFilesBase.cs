@@ -30,16 +30,20 @@ namespace Rendatix.MtConnect.Files
 
         protected void Save_XML_File(string FileName, object Obj)
         {
+            System.IO.FileStream fs = null;
             try
             {
-                System.IO.FileStream fs = new System.IO.FileStream(FileName, System.IO.FileMode.Create);
+                fs = new System.IO.FileStream(FileName, System.IO.FileMode.Create);
                 System.Xml.Serialization.XmlSerializer serializer = new System.Xml.Serialization.XmlSerializer(Obj.GetType());
                 serializer.Serialize(fs, Obj);
-                fs.Close();
             }
             catch
             {
                 throw new Exception("");
+            }
+            finally
+            {
+                if (fs != null) fs.Close();
             }
         }
     }
