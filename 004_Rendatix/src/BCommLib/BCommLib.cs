@@ -1544,7 +1544,8 @@ namespace Rendatix.BCommLib
             //カスタムマクロ変数抽出
             ODBM.datano = number;
             // nul_val is written through the ref argument, so the value set by the ODBM
-            // constructor (true) is replaced by whatever the file reports.
+            // constructor (true) is replaced by whatever the file reports; a value that does not
+            // parse leaves it true.
             ODBM.mcr_val = FILES_MCRN.GetMacroValue(number, ref ODBM.nul_val);
 
             // 一時ファイルを消す。
