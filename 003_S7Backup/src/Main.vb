@@ -103,7 +103,7 @@ Public Class Main
     Private Sub SaveFile()
         Try
             Task.Save()
-            My.Settings.LastConfigFile = SaveFileDialog.FileName
+            My.Settings.LastConfigFile = Task.BackupFile.FileName
             RefreshFilename()
         Catch ex As Exception
             ErrorHandler(ex)

@@ -49,13 +49,16 @@ Public Class PLCControl
     ''' </summary>
     Private Sub TimerRefreshStatus_Tick(sender As Object, e As EventArgs) Handles TimerRefreshStatus.Elapsed
         Try
-            If _SelectedTask Is Nothing Then Return
+            ' Read once: the UI thread may swap the task while this runs.
+            Dim task = _SelectedTask
+            If task Is Nothing Then Return
 
-            RefreshStatus(_SelectedTask.GetCpuStatus.ToString)
+            RefreshStatus(task.GetCpuStatus.ToString)
 
             ' Reached only after a successful read; after an exception or with no task, the timer
-            ' stays stopped until visibility changes or a task is assigned.
-            TimerRefreshStatus.Start()
+            ' stays stopped until visibility changes or a task is assigned. It restarts on the UI
+            ' thread and only while visible, so a Stop made there during the read holds.
+            Me.Invoke(New Action(Sub() If Me.Visible Then TimerRefreshStatus.Start()))
         Catch ex As Exception
             log.Error(ex)
             RefreshStatus(ex.Message)

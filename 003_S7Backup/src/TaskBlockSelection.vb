@@ -124,6 +124,7 @@ Public Class TaskBlockSelection
     End Sub
 
     Private Sub RefreshOfflineList()
+        If _SelectedTask Is Nothing Then Exit Sub
         RefreshList(_SelectedTask.BackupFile.BackupData.Blocks, Me.ListViewOfflineBlocks)
     End Sub
 

@@ -106,7 +106,10 @@ Public Class TaskControl
         Dim dialog As New ReachablePlcDialog
         If dialog.ShowDialog(Me) = DialogResult.OK Then
             If (dialog.SelectedPlc Is Nothing) Then Return
+            ' The task rebuilds its engine, so the panel moves its handler to the new one.
+            RemoveHAndlers()
             SelectedTask.S7ConnectionSettings = dialog.SelectedPlc.S7ConnectionSettings
+            AddHandlers()
             ' Reassigning rebinds the settings view so it shows the newly chosen connection.
             TaskSettingsControl.S7BackupFile = SelectedTask.BackupFile
         End If

@@ -80,13 +80,14 @@ Public Class TaskVM
     End Sub
 
     Public Sub StopPlc()
-        ' Failures are only logged, so the caller gets no sign that the command did not run.
+        ' Failures are logged and passed on, so the caller can show them.
         Try
             Me.log.Info("Stopping PLC")
             Me.S7BackupEngine.PLCConnection.PLCStop()
             Me.log.Info("PLC stopped")
         Catch ex As Exception
             Me.log.Error(ex)
+            Throw
         End Try
     End Sub
     Public Sub StartPlc()
@@ -96,6 +97,7 @@ Public Class TaskVM
             Me.log.Info("PLC started")
         Catch ex As Exception
             Me.log.Error(ex)
+            Throw
         End Try
     End Sub
     Public Sub CompressMemPlc()
@@ -105,10 +107,11 @@ Public Class TaskVM
             Me.log.Info("Memory of PLC Compressed")
         Catch ex As Exception
             Me.log.Error(ex)
+            Throw
         End Try
     End Sub
     ''' <summary>
-    ''' Unlike the commands above, errors here reach the caller.
+    ''' As with the commands above, errors here reach the caller.
     ''' </summary>
     Public Function GetCpuStatus() As PLCState
         Return Me.S7BackupEngine.PLCConnection.PLCGetState

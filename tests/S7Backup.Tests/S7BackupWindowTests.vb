@@ -108,6 +108,23 @@ Public Class S7BackupWindowTests
     End Sub
 
     <Fact>
+    Public Sub SaveRemembersTheOpenedFile()
+        Dim name = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".s7bak")
+        NewTask().Save(name)
+        Dim last = S7_Backup.My.MySettings.Default.LastConfigFile
+        Try
+            Using window As New Main
+                Dim drop As New DragEventArgs(New DataObject(DataFormats.FileDrop, {name}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+                GetType(Form).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(window, {drop})
+                window.SaveToolStripMenuItem.PerformClick()
+                Assert.Equal(name, S7_Backup.My.MySettings.Default.LastConfigFile)
+            End Using
+        Finally
+            S7_Backup.My.MySettings.Default.LastConfigFile = last
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub UploadSelectedOnlineBlockThroughTheProgressDialog()
         Dim selection As New TaskBlockSelection With {.SelectedTask = NewTask()}
         Using Host(selection)
@@ -157,6 +174,15 @@ Public Class S7BackupWindowTests
             GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(selection.ListViewOfflineBlocks, {New ColumnClickEventArgs(0)})
             Dim functions = Names(selection.ListViewOfflineBlocks).Where(Function(n) n.StartsWith("FC")).ToList
             Assert.Equal({"FC1", "FC2", "FC10"}, functions)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FilterClickedBeforeATaskIsAssignedFlipsItsCheck()
+        Dim selection As New TaskBlockSelection
+        Using Host(selection)
+            selection.DatablockCurrentDataToolStripMenuItem.PerformClick()
+            Assert.False(selection.DatablockCurrentDataToolStripMenuItem.Checked)
         End Using
     End Sub
 
@@ -213,6 +239,33 @@ Public Class S7BackupWindowTests
     End Sub
 
     <Fact>
+    Public Sub FoundPlcChosenTakesOverTheConnectionAndItsRunsLockTheSettings()
+        ReachablePlcDialog.Settings = New S7ReachablePLCScannerSettings With {.Port = _Sim.Port}
+        For Each nic In S7ReachablePLCScanner.GetAvailableNiCs.Where(Function(n) n.NetworkInterfaceType <> Net.NetworkInformation.NetworkInterfaceType.Loopback)
+            ReachablePlcDialog.Settings.NicIdExcludeList.Add(nic.Id)
+        Next
+        Dim control As New TaskControl With {.SelectedTask = NewTask()}
+        control.SelectedTask.BackupFile.PLCConnection.Port = PlcSimProcess.FreePort
+        Using Host(control)
+            Dim searched = False
+            Answering(Sub(dialog)
+                          Dim find = CType(dialog, ReachablePlcDialog)
+                          If Not searched Then
+                              searched = True
+                              find.ButtonSearch.PerformClick()
+                          ElseIf find.ButtonSearch.Enabled Then
+                              find.ButtonOK.PerformClick()
+                          End If
+                      End Sub, AddressOf control.ToolStripButtonFind.PerformClick)
+            Assert.Equal(_Sim.Port, control.SelectedTask.BackupFile.PLCConnection.Port)
+            Dim locked As New List(Of Boolean)
+            AddHandler control.SelectedTask.S7BackupEngine.PropertyChanged, Sub() locked.Add(Not control.TabPageSettings.Enabled)
+            control.SelectedTask.S7BackupEngine.Upload({New S7MarkerData(0, 8)})
+            Assert.Contains(True, locked)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PlcTabStopsThePlcAfterYesAndStartsItAgain()
         Dim plc As New PLCControl
         Using Host(plc)
@@ -222,6 +275,44 @@ Public Class S7BackupWindowTests
             WaitUntil(Function() plc.LabelPLCState.Text = "Stopped" AndAlso plc.Panel1.Enabled)
             plc.ButtonStartPlc.PerformClick()
             WaitUntil(Function() plc.LabelPLCState.Text = "Running")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlcTabHiddenWhileAStateReadWaitsReadsNoMore()
+        Dim plc As New PLCControl
+        Using Host(plc)
+            plc.SelectedTask = NewTask()
+            WaitUntil(Function() plc.LabelPLCState.Text = "Running")
+            ' The next read is done and waits for this thread to show its state.
+            Threading.Thread.Sleep(1500)
+            plc.Hide()
+            Dim other = NewTask()
+            other.StopPlc()
+            Dim later = Date.Now.AddSeconds(2.5)
+            WaitUntil(Function() Date.Now > later)
+            other.StartPlc()
+            Assert.Equal("Running", plc.LabelPLCState.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlcTabShowsWhyStartFailed()
+        Dim plc As New PLCControl
+        Dim task = NewTask()
+        task.BackupFile.PLCConnection.Port = PlcSimProcess.FreePort
+        Using Host(plc)
+            plc.SelectedTask = task
+            Dim message As String = Nothing
+            Answering(Sub(dialog)
+                          message = dialog.Controls.OfType(Of Label).Single.Text
+                          CType(dialog.AcceptButton, Button).PerformClick()
+                      End Sub,
+                      Sub()
+                          plc.ButtonStartPlc.PerformClick()
+                          WaitUntil(Function() message IsNot Nothing)
+                      End Sub)
+            Assert.Equal("Connection refused", message)
         End Using
     End Sub
 
