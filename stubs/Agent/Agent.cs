@@ -73,7 +73,7 @@ namespace AgentStandIn
         public static int Main(string[] args)
         {
             string[] rest = args.SkipWhile(a => a == "debug" || a == "run").ToArray();
-            string cfgPath = rest.Length > 0 ? string.Join(" ", rest) : "agent.cfg";
+            string cfgPath = rest.Length > 0 ? rest[0] : "agent.cfg";
             CfgBlock cfg = CfgBlock.Parse(File.ReadAllLines(cfgPath));
 
             string output = (cfg.Block("logger_config") ?? new CfgBlock()).Get("output", "file agent.log");

@@ -2,6 +2,7 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.Net;
+using System.Net.NetworkInformation;
 using System.Net.Sockets;
 using System.Text;
 using System.Threading;
@@ -21,7 +22,8 @@ namespace Rendatix.Tests
     /// </summary>
     public class SamplingTests : IDisposable
     {
-        readonly string Temp = Path.Combine(Path.GetTempPath(), "PririRioSampling" + Guid.NewGuid().ToString("N"));
+        // The MTConnect folder's name holds a space, as a chosen folder may.
+        readonly string Temp = Path.Combine(Path.GetTempPath(), "PririRio Sampling" + Guid.NewGuid().ToString("N"));
         readonly CncServer Cnc = new CncServer(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "CncSim", "NC"));
         readonly int AdapterPort = FreePort();
         readonly int CncPort;
@@ -56,6 +58,8 @@ namespace Rendatix.Tests
             CmnObjs.AppInfo.FILES_BaseAgentCfg_FN = Path.Combine(Base, "base_agent.cfg");
             CmnObjs.AppInfo.FILES_BaseRendatixXml_FN = Path.Combine(Base, "base_rendatix.xml");
             CmnObjs.AppInfo.SetMtConnectFolder(Temp);
+            // The test host runs from elsewhere: the program's folder is Temp/PririRio.
+            CmnObjs.AppInfo.AgentExecFolder = Path.Combine(Temp, "PririRio", "Agent");
             CmnObjs.FILES_Configuration.Items.WaitAgentStartUp = 0;
             cFILES_Settings.cItems Items = CmnObjs.FILES_Settings.Items;
             Items.NcInfoArrayList.Add(new cFILES_Settings.cNcInfo { Id = "NC1", NameOrIpAddress = "127.0.0.1", IpPortNum = NcPort });
@@ -118,18 +122,18 @@ namespace Rendatix.Tests
         [Fact]
         public void StartWithTheAgent_RunsItThroughCmd_AndItsLogGetsTheNcsLines()
         {
-            // cAgentControl runs "cmd.exe /c RunAgent.bat" (cmd.exe found along PATH) in ..\..\Agent from the current folder.
+            // cAgentControl runs "cmd.exe /c RunAgent.bat" (cmd.exe found along PATH) in the Agent folder beside the
+            // program, here started from its own folder.
             string Program = Path.Combine(Temp, "PririRio"), Agent = Path.Combine(Program, "Agent");
             string Log = Path.Combine(Temp, "AGENT", "NC1", "agent.log");
             Directory.CreateDirectory(Agent);
-            Directory.CreateDirectory(Path.Combine(Program, "bin", "Debug"));
             foreach (string Name in new[] { "agent.exe", "RunAgent.bat", "cmd.exe" })
             {
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Name), Path.Combine(Agent, Name));
             }
             Process.Start("chmod", "+x \"" + Path.Combine(Agent, "cmd.exe") + "\"").WaitForExit();
             string Current = Environment.CurrentDirectory, SearchPath = Environment.GetEnvironmentVariable("PATH");
-            Environment.CurrentDirectory = Path.Combine(Program, "bin", "Debug");
+            Environment.CurrentDirectory = Program;
             Environment.SetEnvironmentVariable("PATH", Agent + Path.PathSeparator + SearchPath);
             try
             {
@@ -159,6 +163,17 @@ namespace Rendatix.Tests
             Sample.Stop();
             Assert.Equal(cCMN_NcSamplingResult.eSummaryResult.CommError, Result.SummaryResult);
             Assert.Equal(Rendatix.BCommLib.Result.ConnectError, Result.BCommResult);
+        }
+
+        [Fact]
+        public void AnNcWithoutItsAlarmFile_GivesAnError_AndItsConnectionIsClosed()
+        {
+            File.Delete(Path.Combine(Cnc.Root, "ALARM"));
+            StartAndSubmit(eCMN_AgentMode.TYPE1, CncPort, false, () => { });
+            Sample.Stop();
+            Assert.NotEqual(cCMN_NcSamplingResult.eSummaryResult.OK, Result.SummaryResult);
+            Assert.DoesNotContain(IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpConnections(),
+                Connection => Connection.RemoteEndPoint.Port == CncPort && Connection.State == TcpState.Established);
         }
     }
 }

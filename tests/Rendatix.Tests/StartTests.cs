@@ -6,6 +6,7 @@ using System.Threading;
 using System.Windows.Forms;
 using Rendatix.MtConnect.Common;
 using Rendatix.MtConnect.Files;
+using Rendatix.MtConnect.FormDialog;
 using Rendatix.MtConnect.FormMain;
 using Xunit;
 
@@ -192,7 +193,7 @@ namespace Rendatix.Tests
         }
     }
 
-    /// <summary>R6: the dialog table holds a text for every error id, in Japanese and in English.</summary>
+    /// <summary>R6: the dialog table holds a text for every error id, in Japanese and in English, and an answer for each button.</summary>
     public class DialogTableTests
     {
         [Fact]
@@ -211,6 +212,26 @@ namespace Rendatix.Tests
                         Assert.NotEqual(string.Empty, Dialog.GetDialogStringChar(Id));
                     }
                 }
+            }
+        }
+
+        [Fact]
+        public void FolderCreationError_ItsOnlyButtonQuit_AnswersFatal()
+        {
+            cCMN_CmnObjs CmnObjs = new cCMN_CmnObjs();
+            CmnObjs.AppInfo.PictSymFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Resources", "Symbol");
+            using (System.Windows.Forms.Timer Tmr = new System.Windows.Forms.Timer { Interval = 200 })
+            {
+                // Presses the dialog's button once it shows.
+                Tmr.Tick += (s, e) =>
+                {
+                    foreach (cFormDialog Dlg in Application.OpenForms.OfType<cFormDialog>().Where(f => f.Visible).ToArray())
+                    {
+                        ((Button)Dlg.Controls.Find("Btn_D", true)[0]).PerformClick();
+                    }
+                };
+                Tmr.Start();
+                Assert.Equal(eCMN_ErrorResponse.Fatal, new cCMN_Dialog(CmnObjs).ConfirmDialogPostOption(eCMN_ErrorID.FolderCreateError, "mt"));
             }
         }
     }

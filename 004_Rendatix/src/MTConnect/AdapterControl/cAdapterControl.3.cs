@@ -79,8 +79,8 @@ namespace Rendatix.MtConnect.AdapterControl
 
         /// <summary>
         /// Runs one sample pass: connect, read, publish, disconnect. Any step that fails marks the
-        /// device UNAVAILABLE instead of publishing partial data, and the finally block always
-        /// reports the result to TaskNotify.
+        /// device UNAVAILABLE instead of publishing partial data and disconnects, and the finally
+        /// block always reports the result to TaskNotify.
         /// </summary>
         private void NcSampleTask()
         {
@@ -117,6 +117,7 @@ namespace Rendatix.MtConnect.AdapterControl
             catch
             {
                 AdapterUnavailable();
+                DCOL_DataCollector.Disconnect();
             }
             finally
             {

@@ -66,10 +66,10 @@ namespace Rendatix.MtConnect.AgentControl
                 {
                     StartInfo.FileName = "cmd.exe";
                     StartInfo.Arguments = "/c RunAgent.bat debug ";
-                    StartInfo.Arguments += System.IO.Path.Combine(AgentFolder, "agent.cfg");
-                    // The relative path is resolved against the current directory, so the agent's
-                    // location depends on where this program was started from.
-                    StartInfo.WorkingDirectory = @"..\..\Agent";
+                    StartInfo.Arguments += "\"" + System.IO.Path.Combine(AgentFolder, "agent.cfg") + "\"";
+                    // The agent lies in the Agent folder beside this program, wherever it was
+                    // started from.
+                    StartInfo.WorkingDirectory = CmnObjs.AppInfo.AgentExecFolder;
                     StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
                     AgentProc = System.Diagnostics.Process.Start(StartInfo);
                     IsEnable = true;

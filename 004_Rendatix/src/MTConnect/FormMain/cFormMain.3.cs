@@ -108,7 +108,7 @@ namespace Rendatix.MtConnect.FormMain
 
         /// <summary>
         /// idx is a row index in the list, as returned by Submit. A bad index is ignored by the
-        /// empty catch.
+        /// catch, which still ends the update.
         /// </summary>
         private void LV_NcStatusUpdateExec(int idx)
         {
@@ -128,6 +128,7 @@ namespace Rendatix.MtConnect.FormMain
             }
             catch
             {
+                LV_NcStatus.EndUpdate();
             }
 
         }
@@ -188,6 +189,7 @@ namespace Rendatix.MtConnect.FormMain
             }
             catch
             {
+                LV_NcStatus.EndUpdate();
             }
 
 
