@@ -74,11 +74,15 @@ Public Class CheckPLCConnection
 
     Private Sub ButtonAbort_Click(sender As Object, e As EventArgs) Handles ButtonAbort.Click
         Me.BackgroundWorker.CancelAsync()
+        ' A blocking connect cannot be interrupted, so the dialog closes without waiting for it; the
+        ' worker ends on its own and disconnects.
+        Me.Close()
     End Sub
 
     Private Sub ButtonDetail_Click(sender As Object, e As EventArgs) Handles ButtonDetail.Click
-        Dim pgd As New PropertyGridDialog(Me._Exception)
-        pgd.ShowDialog(Me)
+        Using pgd As New PropertyGridDialog(Me._Exception)
+            pgd.ShowDialog(Me)
+        End Using
     End Sub
 
 #End Region

@@ -39,8 +39,8 @@ Public Class DBViewDialog
     End Sub
 
     Public Sub New(ByVal datablock As S7DataBlock)
-        '  Dieser Aufruf ist für den Designer erforderlich.
-        InitializeComponent()
+        '  Dieser Aufruf ist für den Designer erforderlich und legt die Spalten und die Schreibsperre an.
+        Me.New()
         Me.DataBlock = datablock
     End Sub
 

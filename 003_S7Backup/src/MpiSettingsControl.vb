@@ -107,14 +107,16 @@ Public Class MpiSettingsControl
         InitView()
 
         SetUpToolTips()
-        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, Sub(s, e) SetUpToolTips()
+        Dim cultureChanged As EventHandler = Sub(s, e) SetUpToolTips()
+        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, cultureChanged
+        AddHandler Disposed, Sub(s, e) RemoveHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, cultureChanged
     End Sub
 
     Public Sub SetUpToolTips()
         ToolTip.SetToolTip(ComboBoxComPort, TtComPort.ToString)
         ToolTip.SetToolTip(ComboBoxComPortSpeed, TtComParameters.ToString)
         ToolTip.SetToolTip(ComboBoxParity, TtComParameters.ToString)
-        ToolTip.SetToolTip(NumericUpDownLoaclMPI, TtComParameters.ToString)
+        ToolTip.SetToolTip(NumericUpDownLoaclMPI, TtMpiAdress.ToString)
         ToolTip.SetToolTip(NumericUpDownPlcMPI, TtMpiAdress.ToString)
     End Sub
 

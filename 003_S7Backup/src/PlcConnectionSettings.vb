@@ -86,12 +86,12 @@ Public Class PlcConnectionSettings
             For Each item As ConnectionTypeComboBoxItem In Me.ComboBoxConnectinType.Items
                 If item.ConnectionTyp = _SelectedSettings.ConnectionType Then
                     ' Setting SelectedIndex raises SelectedIndexChanged, which already runs
-                    ' RefreshConnectionDetails before the bindings below exist. If no item
-                    ' matches, the previous selection stays and its type is written into the
-                    ' settings.
+                    ' RefreshConnectionDetails before the bindings below exist.
                     Me.ComboBoxConnectinType.SelectedIndex = Me.ComboBoxConnectinType.Items.IndexOf(item)
                 End If
             Next
+            ' If no item matches, nothing stays selected, so the settings keep their type.
+            If Not Me.ComboBoxConnectinType.Items.Cast(Of ConnectionTypeComboBoxItem).Any(Function(i) i.ConnectionTyp = _SelectedSettings.ConnectionType) Then Me.ComboBoxConnectinType.SelectedIndex = -1
 
             Me.TextBoxConnectionName.DataBindings.Add(New Binding("Text", _SelectedSettings, "ConnectionName", False, DataSourceUpdateMode.OnPropertyChanged))
 
@@ -139,7 +139,8 @@ Public Class PlcConnectionSettings
     Private Sub RefreshConnectionDetails()
         ' Ausgewählte Verbindungsart ermitteln
         Dim selectedConntype = CType(Me.ComboBoxConnectinType.SelectedItem, ConnectionTypeComboBoxItem)
-        Dim libnodaveConnectionType = selectedConntype.ConnectionTyp
+        ' With no item of its type selected, the settings keep their own type.
+        Dim libnodaveConnectionType = If(selectedConntype Is Nothing, _SelectedSettings.ConnectionType, selectedConntype.ConnectionTyp)
 
         ' The settings object takes its connection type from the combo box, not the other way
         ' round.
@@ -147,7 +148,11 @@ Public Class PlcConnectionSettings
             _SelectedSettings.ConnectionType = libnodaveConnectionType
         End If
 
-        ' Each refresh builds a fresh detail control bound to the current settings.
+        ' Each refresh builds a fresh detail control bound to the current settings; the old one is
+        ' disposed.
+        For Each oldControl As Control In Me.GroupBoxConnectionSettings.Controls.Cast(Of Control).ToList
+            oldControl.Dispose()
+        Next
         Me.GroupBoxConnectionSettings.Controls.Clear()
         Dim connectionControl As Control
 
@@ -196,11 +201,21 @@ Public Class PlcConnectionSettings
         Me.InitView()
         Me.SetupTooltips()
 
-        ' Reapplies the current timeout row height after a culture change.
-        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, Sub(sender, e) Me.TimeoutVisible = Me.NumericUpDownTimeout.Visible
+        ' Reapplies the current timeout row height after a culture change; the row keeps it while
+        ' the control is hidden.
+        Dim timeoutChanged As EventHandler = Sub(sender, e) Me.TimeoutVisible = Me.TimeoutVisible
+        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, timeoutChanged
         ' Items display their LocalizedText, so they must be redrawn to pick up the new language.
-        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, Sub(sender, e) Me.ComboBoxConnectinType.RefreshItems()
-        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, Sub(a, e) Me.SetupTooltips()
+        Dim itemsChanged As EventHandler = Sub(sender, e) Me.ComboBoxConnectinType.RefreshItems()
+        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, itemsChanged
+        Dim tooltipsChanged As EventHandler = Sub(a, e) Me.SetupTooltips()
+        AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, tooltipsChanged
+        ' The shared event must not keep a disposed control alive.
+        AddHandler Me.Disposed, Sub(sender, e)
+                                    RemoveHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, timeoutChanged
+                                    RemoveHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, itemsChanged
+                                    RemoveHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, tooltipsChanged
+                                End Sub
     End Sub
 
 

@@ -60,7 +60,7 @@ Partial Class TcpSettingsControl
         'NumericUpDownPort
         '
         resources.ApplyResources(Me.NumericUpDownPort, "NumericUpDownPort")
-        Me.NumericUpDownPort.Maximum = New Decimal(New Integer() {100000000, 0, 0, 0})
+        Me.NumericUpDownPort.Maximum = New Decimal(New Integer() {65535, 0, 0, 0})
         Me.NumericUpDownPort.Name = "NumericUpDownPort"
         '
         'TextBoxIPAdress

@@ -49,8 +49,10 @@ Public Class TcpSettingsControl
 
     Public Sub New()
         InitializeComponent()
-        ' Hints are rebuilt whenever the interface language changes.
-        AddHandler UICultureChanger.UICultureChanged, Sub(a, e) SetupTooltipes()
+        ' Hints are rebuilt whenever the interface language changes, until the control is disposed.
+        Dim cultureChanged As EventHandler = Sub(a, e) SetupTooltipes()
+        AddHandler UICultureChanger.UICultureChanged, cultureChanged
+        AddHandler Disposed, Sub(a, e) RemoveHandler UICultureChanger.UICultureChanged, cultureChanged
     End Sub
     Private Sub InitView()
 

@@ -186,16 +186,31 @@ Public Class S7BackupWindowTests
     End Sub
 
     <Fact>
+    Public Sub DataBlockViewMadeWithTheBlockShowsItsColumnsReadOnly()
+        Dim task = NewTask()
+        task.S7BackupEngine.Upload({New S7DataBlockData(1)})
+        Using db As New DBViewDialog(CType(MC7Converter.GetAWLBlock(Convert.FromBase64String(task.GetOfflineBlocks.Single.Data), 0), S7DataBlock))
+            db.Show()
+            Dim grid = db.TreeGridView.Controls.OfType(Of DataGridView).Single
+            WaitUntil(Function() grid.Rows.Count > 2)
+            Assert.Equal({"Name", "Type", "Current", "Initial", "Address"}, grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText))
+            Assert.True(grid.ReadOnly)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CheckPlcConnectionReportsOkOrTheFailureWithItsException()
         Dim control As New TaskControl With {.SelectedTask = NewTask()}
         Using Host(control)
             Dim messages As New List(Of String)
             Dim failure As Object = Nothing
+            Dim details As Form = Nothing
             Dim answer = Sub(dialog As Form)
                              Dim check = TryCast(dialog, CheckPLCConnection)
                              If check Is Nothing Then
                                  ' The details of the failure.
                                  failure = dialog.Controls.OfType(Of PropertyGrid).Single.SelectedObject
+                                 details = dialog
                                  dialog.Close()
                              ElseIf check.ButtonDetail.Visible AndAlso failure Is Nothing Then
                                  check.ButtonDetail.PerformClick()
@@ -209,7 +224,27 @@ Public Class S7BackupWindowTests
             Answering(answer, AddressOf control.ToolStripButtonCheckPLC.PerformClick)
             Assert.Equal({"The connection to the PLC is OK.", "The connection to the PLC failed."}, messages)
             Assert.IsType(Of SocketException)(failure)
+            Assert.True(details.IsDisposed)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckPlcConnectionAbortReturnsWithoutWaitingForThePlc()
+        Dim control As New TaskControl With {.SelectedTask = NewTask()}
+        ' A PLC that takes the connection but never answers: the check waits for the answer timeout.
+        Dim silent As New TcpListener(Net.IPAddress.Loopback, 0)
+        silent.Start()
+        control.SelectedTask.BackupFile.PLCConnection.Port = CType(silent.LocalEndpoint, Net.IPEndPoint).Port
+        Using Host(control)
+            Dim watch = Stopwatch.StartNew
+            Answering(Sub(dialog)
+                          Dim check = CType(dialog, CheckPLCConnection)
+                          Dim button = If(check.ButtonAbort.Visible, check.ButtonAbort, check.ButtonOK)
+                          button.PerformClick()
+                      End Sub, AddressOf control.ToolStripButtonCheckPLC.PerformClick)
+            Assert.InRange(watch.Elapsed, TimeSpan.Zero, TimeSpan.FromSeconds(3))
+        End Using
+        silent.Stop()
     End Sub
 
     <Fact>
@@ -319,6 +354,51 @@ Public Class S7BackupWindowTests
             Dim name = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".s7bak")
             task.Save(name)
             Assert.Equal(1, S7BackupFile.LoadNew(name).PLCConnection.CpuRack)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PortTypedAbove65535IsHeldAtTheLargestPort()
+        Dim task = NewTask()
+        Dim settings As New TaskSettingsControl With {.S7BackupFile = task.BackupFile}
+        Using Host(settings)
+            Dim port = settings.PlcConnectionSettings1.GroupBoxConnectionSettings.Controls.OfType(Of TcpSettingsControl).Single.NumericUpDownPort
+            port.Focus()
+            port.Controls.OfType(Of TextBox).Single.Text = "70000"
+            settings.PlcConnectionSettings1.NumericUpDownCPUSlot.Focus()
+            Assert.Equal(65535, task.BackupFile.PLCConnection.Port)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionTypeChangeReleasesTheFieldsItReplaces()
+        Dim settings As New TaskSettingsControl With {.S7BackupFile = NewTask().BackupFile}
+        Dim view = settings.PlcConnectionSettings1
+        Dim released As New List(Of Control)
+        Using Host(settings)
+            released.Add(view.GroupBoxConnectionSettings.Controls(0))
+            view.ComboBoxConnectinType.SelectedIndex = 1
+            Dim mpi = view.GroupBoxConnectionSettings.Controls.OfType(Of MpiSettingsControl).Single
+            Assert.Equal("Station address on the MPI bus", mpi.ToolTip.GetToolTip(mpi.NumericUpDownLoaclMPI))
+            released.Add(mpi)
+            view.ComboBoxConnectinType.SelectedIndex = 0
+            Assert.All(released, Sub(c) Assert.True(c.IsDisposed))
+        End Using
+        ' Neither they nor the closed settings view are still called on a change of language.
+        released.Add(view)
+        Dim handlers = CType(GetType(UICultureChanger).GetField("UICultureChangedEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), [Delegate])
+        Assert.Empty(If(handlers?.GetInvocationList, {}).Where(Function(h) released.Contains(TryCast(h.Target, Control))))
+    End Sub
+
+    <Fact>
+    Public Sub TimeoutFieldStaysAfterALanguageChangeWhileHidden()
+        Dim view As New PlcConnectionSettings With {.TimeoutVisible = True}
+        Using form = Host(view)
+            form.Hide()
+            UICultureChanger.ChangeUICulture(CultureInfo.CurrentUICulture)
+            CultureInfo.DefaultThreadCurrentUICulture = Nothing
+            form.Show()
+            Assert.True(view.NumericUpDownTimeout.Visible)
         End Using
     End Sub
 
