@@ -37,14 +37,12 @@ namespace Rendatix.MtConnect.Files
                 fs = new System.IO.FileStream(FileName, System.IO.FileMode.Create);
                 System.Xml.Serialization.XmlSerializer serializer = new System.Xml.Serialization.XmlSerializer(Obj.GetType());
                 serializer.Serialize(fs, Obj);
+                fs.Close();
             }
             catch
             {
-                throw new Exception("");
-            }
-            finally
-            {
                 if (fs != null) fs.Close();
+                throw new Exception("");
             }
         }
     }
