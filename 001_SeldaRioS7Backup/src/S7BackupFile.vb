@@ -109,8 +109,7 @@ Public Class S7BackupFile
     End Sub
 
     Public Sub Load()
-        Dim newFile As S7BackupFile = LoadNew(FileName)
-        Tools.ObjectTools.CopyPropertiesTo(Of S7BackupFile, S7BackupFile)(newFile, Me)
+        Tools.ObjectTools.CopyPropertiesTo(Of S7BackupFile, S7BackupFile)(LoadNew(FileName), Me)
         ResetIsDirty()
     End Sub
 
@@ -155,8 +154,7 @@ Public Class S7BackupFile
         Dim versionXPath As String = String.Format("/Complex[@name='{0}']/Properties/Simple[@name='FileVersion']/@value", XmlRoot)
         ' The file must contain a FileVersion value that Version can parse. Otherwise this
         ' throws, and LoadNew passes the error to Repair.
-        Dim VersionString As String = Xmldoc.SelectSingleNode(versionXPath).Value
-        Dim FileVersion As New Version(VersionString)
+        Dim FileVersion As New Version(Xmldoc.SelectSingleNode(versionXPath).Value)
         If Version > FileVersion Then
             Upgrade(Xmldoc, FileVersion, filename)
             ' Stamp the current version so the deserialized FileVersion matches the upgraded

@@ -234,8 +234,7 @@ Public Class S7BackupProcessor
         End If
         Try
 
-            Dim Blocks = GetOnlineBlockList()
-            Upload(Blocks)
+            Upload(GetOnlineBlockList())
         Catch ex As Exception
             Log.Error(ex)
             Exception = ex
@@ -280,8 +279,7 @@ Public Class S7BackupProcessor
             Dim MarkerCount As Integer = 255 'Marker size is 255 by default. but lets check if it is there
             Dim SZL_ID As Int16 = &H14
             ' If no entry has Index 8, the default of 255 markers is kept.
-            Dim SZL As SZLData = PLCConnection.PLCGetSZL(SZL_ID, 1)
-            For Each SZLset As xy14Dataset In SZL.SZLDaten
+            For Each SZLset As xy14Dataset In PLCConnection.PLCGetSZL(SZL_ID, 1).SZLDaten
                 If SZLset.Index = &H8 Then
                     MarkerCount = SZLset.Anzahl
                 End If
