@@ -251,9 +251,9 @@ Module Main
     ''' Turns the Blocks argument into upload items. Both ',' and ';' separate entries. Entries are
     ''' not trimmed, so "FC1, FC2" yields " FC2".
     ''' </summary>
-    Private Function ParseBlockSelection(cmdline As String) As IEnumerable(Of S7Data)
+    Private Function ParseBlockSelection(blocks As String) As IEnumerable(Of S7Data)
 
-        Dim ToUploadBlocks = cmdline.Replace(";", ",").Split(","c)
+        Dim ToUploadBlocks = blocks.Replace(";", ",").Split(","c)
         Dim List As New List(Of S7Data)
 
         For Each Blockname In ToUploadBlocks
