@@ -42,7 +42,7 @@ Public Class TcpSettingsControl
         GetType(UpDownBase).GetMethod("ValidateEditText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sender, Nothing)
     End Sub
 
-    Private Sub PlcConnectionSettings_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub TcpSettingsControl_Load(sender As Object, e As EventArgs) Handles Me.Load
         InitView()
         SetupTooltipes()
     End Sub
