@@ -76,7 +76,7 @@ Public Class PLCControl
         LabelPLCState.Text = status
     End Sub
 
-    Private Sub BackgroundWorkerMemResPlc_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerMemComPlc.DoWork
+    Private Sub BackgroundWorkerMemComPlc_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerMemComPlc.DoWork
         Try
             If _SelectedTask Is Nothing Then Return
 
@@ -137,7 +137,7 @@ Public Class PLCControl
         End If
     End Sub
 
-    Private Sub BackgroundWorkerMemResPlc_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) _
+    Private Sub BackgroundWorkerMemComPlc_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) _
         Handles BackgroundWorkerMemComPlc.RunWorkerCompleted
         EnableControlls()
 
