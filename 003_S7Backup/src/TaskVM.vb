@@ -56,23 +56,23 @@ Public Class TaskVM
         ' The dialog watches the processor before the work is queued, and ShowDialog blocks the UI
         ' until it closes at the end of the run.
         Dim d = New TaskStateDialog(_S7BackupEngine)
-        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.UploadAll())
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.UploadAll())
         d.ShowDialog(Me.FindForm)
     End Sub
     Public Sub DoDownloadAll()
         Dim d = New TaskStateDialog(_S7BackupEngine)
-        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.DownloadAll())
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.DownloadAll())
         d.ShowDialog(Me.FindForm)
     End Sub
 
     Public Sub DoUpload(ByVal blocks As IEnumerable(Of S7Data))
         Dim d = New TaskStateDialog(_S7BackupEngine)
-        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.Upload(blocks))
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.Upload(blocks))
         d.ShowDialog(Me.FindForm)
     End Sub
     Public Sub DoDownload(ByVal blocks As IEnumerable(Of S7Data))
         Dim d = New TaskStateDialog(_S7BackupEngine)
-        Dim t = System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.Download(blocks))
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub(state) _S7BackupEngine.Download(blocks))
         d.ShowDialog(Me.FindForm)
     End Sub
     Public Sub AbortTask()
@@ -133,8 +133,7 @@ Public Class TaskVM
     End Sub
     Public Sub ReLoad()
         ' Loads a fresh copy from the current file name, dropping unsaved changes held in memory.
-        Dim newcopy = S7BackupFile.LoadNew(_BackupFile.FileName)
-        _BackupFile = newcopy
+        _BackupFile = S7BackupFile.LoadNew(_BackupFile.FileName)
         _S7BackupEngine = New S7BackupProcessor(BackupFile)
     End Sub
     Public Sub Save(ByVal filename As String)
