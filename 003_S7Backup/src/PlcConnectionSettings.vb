@@ -165,8 +165,7 @@ Public Class PlcConnectionSettings
 
             ' Connection types without their own editor show every property in a grid.
             Case Else
-                Dim props As New PropertyGrid With {.SelectedObject = _SelectedSettings}
-                connectionControl = props
+                connectionControl = New PropertyGrid With {.SelectedObject = _SelectedSettings}
 
         End Select
         Me.GroupBoxConnectionSettings.Controls.Add(connectionControl)
