@@ -13,26 +13,6 @@ Imports SeldaRio.Windows
 Public Class Main
 
 #Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
-#Disable Warning BC42105 ' Function ermittelt keinen Wert für alle Pfade des Programmcodes.
 
     Private Log As New Logger(Me.GetType().Name)
 
