@@ -17,18 +17,18 @@ namespace Rendatix.MtConnect.Common
             // one response per button in button order, the default button index and one color
             // definition per language. Text and ColorDef are indexed by language, BtnResult by the
             // clicked button.
-            stDialogDefine[] defineArray1 = new stDialogDefine[] { new stDialogDefine(eCMN_ErrorID.None, 0, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "" }, new string[] { "" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Cancel }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.FileAccessError, 0x3e8, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "ファイルアクセスエラー" }, new string[] { "中断" }), new stDialogText("", new string[] { "File access error." }, new string[] { "QUIT" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Fatal }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.ConfigurationFileNotFound, 0x3ea, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "コンフィグレーションファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Configuration file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.AlarmDefFileNotFound, 0x3eb, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "アラーム定義ファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Alarm definition file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.SettingFileNotFound, 0x3ec, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "設定ファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Setting file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.ConfirmDelete, 0x3ef, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { " を削除します。", "よろしいですか？" }, new string[] { "OK", "キャンセル" }), new stDialogText("", new string[] { " Delete.", "Is it OK ?" }, new string[] { "OK", "CANCEL" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK, eCMN_ErrorResponse.Cancel }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.ConfirmAlreadyExist, 0x3f0, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { " は既に登録されています。" }, new string[] { "OK" }), new stDialogText("", new string[] { " It is already registered." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.InputDataError, 0x3f3, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "入力データエラー" }, new string[] { "OK" }), new stDialogText("", new string[] { "Input data error." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.WorkingFolderNotExit, 0x3f5, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "作業用フォルダがありません" }, new string[] { "OK" }), new stDialogText("", new string[] { "Working folder not exist." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.FolderCreateError, 0x3f6, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "フォルダ作成エラー" }, new string[] { "中断" }), new stDialogText("", new string[] { "Folder creation error." }, new string[] { "QUIT" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Fatal }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.RunningNow, 0x3f7, eSymbol.Information, new stDialogText[] { new stDialogText("", new string[] { "実行を停止して下さい" }, new string[] { "OK" }), new stDialogText("", new string[] { "Please stop running." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.MultiExecError, 0x2328, eSymbol.Error, new stDialogText[] { 
+            stDialogDefine[] defineTable = new stDialogDefine[] { new stDialogDefine(eCMN_ErrorID.None, 0, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "" }, new string[] { "" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Cancel }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.FileAccessError, 0x3e8, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "ファイルアクセスエラー" }, new string[] { "中断" }), new stDialogText("", new string[] { "File access error." }, new string[] { "QUIT" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Fatal }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.ConfigurationFileNotFound, 0x3ea, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "コンフィグレーションファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Configuration file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.AlarmDefFileNotFound, 0x3eb, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "アラーム定義ファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Alarm definition file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.SettingFileNotFound, 0x3ec, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "設定ファイルなし" }, new string[] { "OK" }), new stDialogText("", new string[] { "Setting file not found." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.ConfirmDelete, 0x3ef, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { " を削除します。", "よろしいですか？" }, new string[] { "OK", "キャンセル" }), new stDialogText("", new string[] { " Delete.", "Is it OK ?" }, new string[] { "OK", "CANCEL" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK, eCMN_ErrorResponse.Cancel }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.ConfirmAlreadyExist, 0x3f0, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { " は既に登録されています。" }, new string[] { "OK" }), new stDialogText("", new string[] { " It is already registered." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.InputDataError, 0x3f3, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "入力データエラー" }, new string[] { "OK" }), new stDialogText("", new string[] { "Input data error." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.WorkingFolderNotExit, 0x3f5, eSymbol.Warning, new stDialogText[] { new stDialogText("", new string[] { "作業用フォルダがありません" }, new string[] { "OK" }), new stDialogText("", new string[] { "Working folder not exist." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.FolderCreateError, 0x3f6, eSymbol.Error, new stDialogText[] { new stDialogText("", new string[] { "フォルダ作成エラー" }, new string[] { "中断" }), new stDialogText("", new string[] { "Folder creation error." }, new string[] { "QUIT" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Fatal }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.RunningNow, 0x3f7, eSymbol.Information, new stDialogText[] { new stDialogText("", new string[] { "実行を停止して下さい" }, new string[] { "OK" }), new stDialogText("", new string[] { "Please stop running." }, new string[] { "OK" }) }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.OK }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }), new stDialogDefine(eCMN_ErrorID.MultiExecError, 0x2328, eSymbol.Error, new stDialogText[] { 
                     new stDialogText("", new string[] { "既に起動されています。多重起動はできません。", "It has already been started.Multiple startup is not possible." }, new string[] { "中断" }), new stDialogText("", new string[] { "It has already been started.Multiple startup is not possible." }, new string[] { "QUIT" })
                  }, new eCMN_ErrorResponse[] { eCMN_ErrorResponse.Quit }, 0, new stColorDef[] { new stColorDef(false, 0, 0, Color.Black), new stColorDef(false, 0, 0, Color.Black) }) };
             this.ErrorInfo = new Hashtable();
-            this.DialogDefineTable = defineArray1;
+            this.DialogDefineTable = defineTable;
             this.CmnObjs = CmnObjs;
             this.ErrorInfo.Clear();
             // Ids must be unique: Hashtable.Add throws on a duplicate key, so a repeated id makes
             // construction fail.
-            foreach (stDialogDefine defineArray2 in this.DialogDefineTable)
+            foreach (stDialogDefine define in this.DialogDefineTable)
             {
-                this.ErrorInfo.Add(defineArray2.Id, defineArray2);
+                this.ErrorInfo.Add(define.Id, define);
             }
         }
 
@@ -65,23 +65,23 @@ namespace Rendatix.MtConnect.Common
 
         public eCMN_ErrorResponse ConfirmDialog(eCMN_ErrorID id)
         {
-            eCMN_ErrorResponse cancel = eCMN_ErrorResponse.None;
+            eCMN_ErrorResponse response = eCMN_ErrorResponse.None;
             try
             {
                 // Language is used directly as an index into Text, so every table entry must list
                 // its texts in the same language order; None has only one text entry, so
                 // any language other than index 0 throws here and yields None.
-                int model = (int) this.CmnObjs.Language;
+                int lang = (int) this.CmnObjs.Language;
                 stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
                 string title = "";
                 // Title is the shared alarm caption, the number in brackets and the per-language
                 // title, e.g. caption + " [1000] " + "" for FileAccessError.
-                title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString() + "] " + define.Text[model].Title;
+                title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString() + "] " + define.Text[lang].Title;
                 cCMN_Dialog.eSymbol symbol = define.Symbol;
                 string symbolFileName = this.Symbol2PictFileName(define.Symbol);
-                string[] lines = define.Text[model].Lines;
-                string[] btnText = define.Text[model].BtnText;
-                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[model]);
+                string[] lines = define.Text[lang].Lines;
+                string[] btnText = define.Text[lang].BtnText;
+                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[lang]);
                 cFormDialog dialog = new cFormDialog(descriptor);
                 dialog.ShowDialog();
                 // The form's Result is a button index. An index beyond the BtnResult entries
@@ -89,13 +89,13 @@ namespace Rendatix.MtConnect.Common
                 // captions than responses reports None for the extra buttons.
                 if (dialog.Result < define.BtnResult.Length)
                 {
-                    cancel = define.BtnResult[dialog.Result];
+                    response = define.BtnResult[dialog.Result];
                 }
             }
             catch
             {
             }
-            return cancel;
+            return response;
         }
 
         public string Dialog2StringLog(cCMN_Error Err, bool inspect_result)
@@ -115,21 +115,21 @@ namespace Rendatix.MtConnect.Common
         /// </summary>
         public string Dialog2StringSub(cCMN_Error Err, bool forLogmsg, bool inspect_result, bool langJPN)
         {
-            string str = string.Empty;
+            string text = string.Empty;
             stDialogDefine define = new stDialogDefine();
-            string str2 = string.Empty;
+            string prefix = string.Empty;
             if (forLogmsg)
             {
                 if (inspect_result)
                 {
-                    str2 = "アラーム登録:";
+                    prefix = "アラーム登録:";
                 }
                 else
                 {
-                    str2 = "ダイアログ応答:";
+                    prefix = "ダイアログ応答:";
                 }
             }
-            int num2;
+            int lang;
             switch (Err.OptMode)
             {
                 case eCMN_ErrorOptMode.NoOption:
@@ -137,11 +137,11 @@ namespace Rendatix.MtConnect.Common
                     {
                         if (!langJPN)
                         {
-                            num2 = (int) this.CmnObjs.Language;
+                            lang = (int) this.CmnObjs.Language;
                         }
                         else
                         {
-                            num2 = 0;
+                            lang = 0;
                         }
                         define = (stDialogDefine) this.ErrorInfo[Err.ID];
                         // A zero number suppresses both the prefix and the number, so
@@ -150,13 +150,13 @@ namespace Rendatix.MtConnect.Common
                         {
                             // Number is padded to four digits, e.g. 1000 gives "ダイアログ応答:1000" in
                             // log mode.
-                            str = str2 + define.Number.ToString("0000");
+                            text = prefix + define.Number.ToString("0000");
                         }
-                        foreach (string str5 in define.Text[num2].Lines)
+                        foreach (string line in define.Text[lang].Lines)
                         {
-                            if (str5 != "")
+                            if (line != "")
                             {
-                                str = str + "/" + str5;
+                                text = text + "/" + line;
                             }
                         }
                     }
@@ -170,22 +170,22 @@ namespace Rendatix.MtConnect.Common
                     {
                         if (!langJPN)
                         {
-                            num2 = (int) this.CmnObjs.Language;
+                            lang = (int) this.CmnObjs.Language;
                         }
                         else
                         {
-                            num2 = 0;
+                            lang = 0;
                         }
                         define = (stDialogDefine) this.ErrorInfo[Err.ID];
                         if (define.Number != 0)
                         {
-                            str = str2 + define.Number.ToString("0000");
+                            text = prefix + define.Number.ToString("0000");
                         }
-                        foreach (string str9 in define.Text[num2].Lines)
+                        foreach (string line in define.Text[lang].Lines)
                         {
-                            if (str9 != "")
+                            if (line != "")
                             {
-                                str = str + "/" + str9;
+                                text = text + "/" + line;
                             }
                         }
                     }
@@ -194,7 +194,7 @@ namespace Rendatix.MtConnect.Common
                     }
                     // The option is appended even when the lookup above failed, so the result can
                     // be just "/" plus the option.
-                    str = str + "/" + Err.OptStr;
+                    text = text + "/" + Err.OptStr;
                     break;
 
                 case eCMN_ErrorOptMode.PreOption:
@@ -202,28 +202,28 @@ namespace Rendatix.MtConnect.Common
                     {
                         if (!langJPN)
                         {
-                            num2 = (int) this.CmnObjs.Language;
+                            lang = (int) this.CmnObjs.Language;
                         }
                         else
                         {
-                            num2 = 0;
+                            lang = 0;
                         }
                         define = (stDialogDefine) this.ErrorInfo[Err.ID];
                         if (define.Number != 0)
                         {
-                            str = str2 + define.Number.ToString("0000") + "/" + Err.OptStr;
+                            text = prefix + define.Number.ToString("0000") + "/" + Err.OptStr;
                         }
                         else
                         {
-                            // With no number the option leads the text, since str is still empty
+                            // With no number the option leads the text, since text is still empty
                             // at this point and the prefix is not added.
-                            str = str + Err.OptStr;
+                            text = text + Err.OptStr;
                         }
-                        foreach (string str5 in define.Text[num2].Lines)
+                        foreach (string line in define.Text[lang].Lines)
                         {
-                            if (str5 != "")
+                            if (line != "")
                             {
-                                str = str + "/" + str5;
+                                text = text + "/" + line;
                             }
                         }
                     }
@@ -235,11 +235,11 @@ namespace Rendatix.MtConnect.Common
                 case eCMN_ErrorOptMode.MultiLineMsg:
                     // Free text lines are space separated and no definition or number is used, so
                     // this mode never carries the log prefix.
-                    foreach (string str4 in Err.MultiLineMsg)
+                    foreach (string line in Err.MultiLineMsg)
                     {
-                        if (str4 != "")
+                        if (line != "")
                         {
-                            str = str + " " + str4;
+                            text = text + " " + line;
                         }
                     }
                     break;
@@ -249,33 +249,33 @@ namespace Rendatix.MtConnect.Common
                     {
                         if (!langJPN)
                         {
-                            num2 = (int) this.CmnObjs.Language;
+                            lang = (int) this.CmnObjs.Language;
                         }
                         else
                         {
-                            num2 = 0;
+                            lang = 0;
                         }
                         define = (stDialogDefine) this.ErrorInfo[Err.ID];
                         if (define.Number != 0)
                         {
-                            str = str2 + define.Number.ToString("0000");
+                            text = prefix + define.Number.ToString("0000");
                         }
-                        foreach (string str11 in define.Text[num2].Lines)
+                        foreach (string line in define.Text[lang].Lines)
                         {
-                            if (str11 != "")
+                            if (line != "")
                             {
-                                str = str + "/" + str11;
+                                text = text + "/" + line;
                             }
                         }
-                        str = str + "/" + Err.OptStr;
+                        text = text + "/" + Err.OptStr;
                         // The colon separates the defined text and option from the caller's free
                         // lines, e.g. "1000/File access error./opt: a b".
-                        str = str + ":";
-                        foreach (string str10 in Err.MultiLineMsg)
+                        text = text + ":";
+                        foreach (string line in Err.MultiLineMsg)
                         {
-                            if (str10 != "")
+                            if (line != "")
                             {
-                                str = str + " " + str10;
+                                text = text + " " + line;
                             }
                         }
                     }
@@ -284,79 +284,79 @@ namespace Rendatix.MtConnect.Common
                     }
                     break;
             }
-            return str;
+            return text;
         }
 
         public string GetDialogString(eCMN_ErrorID ID)
         {
-            string path = string.Empty;
-            int index = (int) this.CmnObjs.Language;
+            string text = string.Empty;
+            int lang = (int) this.CmnObjs.Language;
             // No try block: an unknown id or a language index outside Text throws to the caller.
             // Empty lines are kept, so they yield consecutive slashes.
             stDialogDefine define = (stDialogDefine) this.ErrorInfo[ID];
-            path = define.Number.ToString("0000");
-            foreach (string str2 in define.Text[index].Lines)
+            text = define.Number.ToString("0000");
+            foreach (string line in define.Text[lang].Lines)
             {
-                path = path + "/" + str2;
+                text = text + "/" + line;
             }
-            return path;
+            return text;
         }
 
         public string GetDialogStringChar(eCMN_ErrorID ID)
         {
-            string path = string.Empty;
-            int index = (int) this.CmnObjs.Language;
+            string text = string.Empty;
+            int lang = (int) this.CmnObjs.Language;
             stDialogDefine define = (stDialogDefine) this.ErrorInfo[ID];
-            int num2 = 0;
-            foreach (string str2 in define.Text[index].Lines)
+            int lineIdx = 0;
+            foreach (string line in define.Text[lang].Lines)
             {
                 // Only the first line is added without a slash, so the result has no leading
                 // number and no leading separator.
-                if (num2++ <= 0)
+                if (lineIdx++ <= 0)
                 {
-                    path = path + str2;
+                    text = text + line;
                 }
                 else
                 {
-                    path = path + "/" + str2;
+                    text = text + "/" + line;
                 }
             }
-            return path;
+            return text;
         }
 
         public eCMN_ErrorResponse ConfirmDialogPreOption(eCMN_ErrorID id, string option)
         {
-            eCMN_ErrorResponse cancel = eCMN_ErrorResponse.None;
+            eCMN_ErrorResponse response = eCMN_ErrorResponse.None;
             try
             {
-                int model = (int) this.CmnObjs.Language;
+                int lang = (int) this.CmnObjs.Language;
                 stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
                 string title = "";
                 // Unlike ConfirmDialog, this title pads the number to four digits, e.g. 1007 stays
                 // "1007" but 5 would show "0005".
-                title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString("0000") + "] " + define.Text[model].Title;
+                title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString("0000") + "] " + define.Text[lang].Title;
                 cCMN_Dialog.eSymbol symbol = define.Symbol;
                 string symbolFileName = this.Symbol2PictFileName(define.Symbol);
-                string[] lines = define.Text[model].Lines;
-                string[] btnText = define.Text[model].BtnText;
-                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[model]);
-                string[] textArray2 = descriptor.Lines;
+                string[] lines = define.Text[lang].Lines;
+                string[] btnText = define.Text[lang].BtnText;
+                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[lang]);
+                string[] descLines = descriptor.Lines;
                 // The option is prefixed to the first message line, e.g. option "Pump1" with line
                 // " Delete." shows "Pump1 Delete.". Entries intended for this mode begin their
                 // first line with a space for that reason. A definition with no lines throws and
                 // yields None.
-                textArray2[0] = option + textArray2[0];
+                descLines[0] = option + descLines[0];
                 cFormDialog dialog = new cFormDialog(descriptor);
                 dialog.ShowDialog();
                 if (dialog.Result < define.BtnResult.Length)
                 {
-                    cancel = define.BtnResult[dialog.Result];
+                    response = define.BtnResult[dialog.Result];
                 }
             }
             catch
             {
             }
-            return cancel;
+            return response;
         }
 
         /// <summary>
@@ -373,30 +373,30 @@ namespace Rendatix.MtConnect.Common
         /// </summary>
         public eCMN_ErrorResponse PostOptionWithMultiLine(eCMN_ErrorID id, string option, string[] msg)
         {
-            string[] strArray = new string[msg.Length + 1];
-            strArray[0] = option;
-            msg.CopyTo(strArray, 1);
-            return this.ConfirmDialogMultiLineMsg(id, strArray);
+            string[] lines = new string[msg.Length + 1];
+            lines[0] = option;
+            msg.CopyTo(lines, 1);
+            return this.ConfirmDialogMultiLineMsg(id, lines);
         }
 
         public eCMN_ErrorResponse ConfirmDialogNewLineOption(eCMN_ErrorID id, string option)
         {
-            eCMN_ErrorResponse cancel = eCMN_ErrorResponse.None;
+            eCMN_ErrorResponse response = eCMN_ErrorResponse.None;
             try
             {
-                int model = (int) this.CmnObjs.Language;
+                int lang = (int) this.CmnObjs.Language;
                 stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
-                string title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString("0000") + "] " + define.Text[model].Title;
+                string title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString("0000") + "] " + define.Text[lang].Title;
                 cCMN_Dialog.eSymbol symbol = define.Symbol;
                 string symbolFileName = this.Symbol2PictFileName(define.Symbol);
-                string[] lines = define.Text[model].Lines;
-                string[] btnText = define.Text[model].BtnText;
-                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[model]);
-                string[] textArray2 = descriptor.Lines;
+                string[] lines = define.Text[lang].Lines;
+                string[] btnText = define.Text[lang].BtnText;
+                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[lang]);
+                string[] descLines = descriptor.Lines;
                 // The option is appended in parentheses to the second line, so the definition must
                 // have at least two lines; with one line the index throws and the method returns
                 // None.
-                textArray2[1] = textArray2[1] + "(" + option + ")";
+                descLines[1] = descLines[1] + "(" + option + ")";
                 // LineCount is raised after the descriptor is built, so the form lays out one more
                 // line than the descriptor counted from the lines array.
                 descriptor.LineCount += 1;
@@ -404,55 +404,55 @@ namespace Rendatix.MtConnect.Common
                 dialog.ShowDialog();
                 if (dialog.Result < define.BtnResult.Length)
                 {
-                    cancel = define.BtnResult[dialog.Result];
+                    response = define.BtnResult[dialog.Result];
                 }
             }
             catch
             {
             }
-            return cancel;
+            return response;
         }
 
         public eCMN_ErrorResponse ConfirmDialogMultiLineMsg(eCMN_ErrorID id, string[] msg)
         {
-            eCMN_ErrorResponse cancel = eCMN_ErrorResponse.None;
+            eCMN_ErrorResponse response = eCMN_ErrorResponse.None;
             try
             {
-                int model = (int) this.CmnObjs.Language;
+                int lang = (int) this.CmnObjs.Language;
                 stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
-                string title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString() + "] " + define.Text[model].Title;
+                string title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString() + "] " + define.Text[lang].Title;
                 // Combined line array holds the table lines followed by the caller's lines; an
                 // empty msg leaves only the table lines, a null msg throws and the method returns
                 // None.
-                string[] strArray = new string[msg.Length + define.Text[model].Lines.Length];
-                int num2 = 0;
-                string[] strArray2 = define.Text[model].Lines;
-                for (int i = 0; i < strArray2.Length; i++)
+                string[] lines = new string[msg.Length + define.Text[lang].Lines.Length];
+                int lineCount = 0;
+                string[] source = define.Text[lang].Lines;
+                for (int i = 0; i < source.Length; i++)
                 {
-                    string str2 = strArray2[i];
-                    strArray[num2++] = str2;
+                    string line = source[i];
+                    lines[lineCount++] = line;
                 }
-                strArray2 = msg;
-                for (int i = 0; i < strArray2.Length; i++)
+                source = msg;
+                for (int i = 0; i < source.Length; i++)
                 {
-                    string str3 = strArray2[i];
-                    strArray[num2++] = str3;
+                    string line = source[i];
+                    lines[lineCount++] = line;
                 }
                 cCMN_Dialog.eSymbol symbol = define.Symbol;
                 string symbolFileName = this.Symbol2PictFileName(define.Symbol);
-                string[] btnText = define.Text[model].BtnText;
-                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, strArray, btnText, define.DefaultBtn, define.ColorDef[model]);
+                string[] btnText = define.Text[lang].BtnText;
+                cFormDialog.cDescriptor descriptor = new cFormDialog.cDescriptor(symbol, title, symbolFileName, lines, btnText, define.DefaultBtn, define.ColorDef[lang]);
                 cFormDialog dialog = new cFormDialog(descriptor);
                 dialog.ShowDialog();
                 if (dialog.Result < define.BtnResult.Length)
                 {
-                    cancel = define.BtnResult[dialog.Result];
+                    response = define.BtnResult[dialog.Result];
                 }
             }
             catch
             {
             }
-            return cancel;
+            return response;
         }
 
         /// <summary>
@@ -461,7 +461,7 @@ namespace Rendatix.MtConnect.Common
         /// </summary>
         private string Symbol2PictFileName(cCMN_Dialog.eSymbol sym)
         {
-            string str = string.Empty;
+            string path = string.Empty;
             switch (sym)
             {
                 case cCMN_Dialog.eSymbol.NG:
@@ -482,7 +482,7 @@ namespace Rendatix.MtConnect.Common
                 case cCMN_Dialog.eSymbol.Error:
                     return Path.Combine(this.CmnObjs.AppInfo.PictSymFolder, "FatalError.png");
             }
-            return str;
+            return path;
         }
 
         /// <summary>
