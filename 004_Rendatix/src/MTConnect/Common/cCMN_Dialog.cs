@@ -73,10 +73,9 @@ namespace Rendatix.MtConnect.Common
                 // any language other than index 0 throws here and yields None.
                 int lang = (int) this.CmnObjs.Language;
                 stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
-                string title = "";
                 // Title is the shared alarm caption, the number in brackets and the per-language
                 // title, e.g. caption + " [1000] " + "" for FileAccessError.
-                title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString() + "] " + define.Text[lang].Title;
+                string title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString() + "] " + define.Text[lang].Title;
                 cCMN_Dialog.eSymbol symbol = define.Symbol;
                 string symbolFileName = this.Symbol2PictFileName(define.Symbol);
                 string[] lines = define.Text[lang].Lines;
@@ -331,10 +330,9 @@ namespace Rendatix.MtConnect.Common
             {
                 int lang = (int) this.CmnObjs.Language;
                 stDialogDefine define = (stDialogDefine) this.ErrorInfo[id];
-                string title = "";
                 // Unlike ConfirmDialog, this title pads the number to four digits, e.g. 1007 stays
                 // "1007" but 5 would show "0005".
-                title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString("0000") + "] " + define.Text[lang].Title;
+                string title = this.CmnObjs.CharString.GetString(cCMN_CharString.eId.AlarmDialogTitile) + " [" + define.Number.ToString("0000") + "] " + define.Text[lang].Title;
                 cCMN_Dialog.eSymbol symbol = define.Symbol;
                 string symbolFileName = this.Symbol2PictFileName(define.Symbol);
                 string[] lines = define.Text[lang].Lines;
@@ -429,14 +427,12 @@ namespace Rendatix.MtConnect.Common
                 string[] source = define.Text[lang].Lines;
                 for (int i = 0; i < source.Length; i++)
                 {
-                    string line = source[i];
-                    lines[lineCount++] = line;
+                    lines[lineCount++] = source[i];
                 }
                 source = msg;
                 for (int i = 0; i < source.Length; i++)
                 {
-                    string line = source[i];
-                    lines[lineCount++] = line;
+                    lines[lineCount++] = source[i];
                 }
                 cCMN_Dialog.eSymbol symbol = define.Symbol;
                 string symbolFileName = this.Symbol2PictFileName(define.Symbol);
