@@ -169,7 +169,7 @@ namespace PririRio
 				try
 				{
 					// Add() Key 値は重複できない
-					NcList.Add((object)NcInfo.Id, (object)NcInfo);
+					NcList.Add(NcInfo.Id, NcInfo);
 				}
 				catch
 				{
@@ -189,7 +189,7 @@ namespace PririRio
 							{
 								// Agent folders are named by NC Id, so the folder name is the
 								// lookup key; a missing key returns null from Hashtable.
-								cFILES_Settings.cNcInfo NcInfo = (cFILES_Settings.cNcInfo) NcList[(object) Path.GetFileName(FolderName)];
+								cFILES_Settings.cNcInfo NcInfo = (cFILES_Settings.cNcInfo) NcList[Path.GetFileName(FolderName)];
 								if (NcInfo == null)
 								{
 									// NcListに設定がない

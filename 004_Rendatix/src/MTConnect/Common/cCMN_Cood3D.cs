@@ -28,7 +28,7 @@ namespace Rendatix.MtConnect.Common
             string Ret = string.Empty;
             try
             {
-                double val_d = double.Parse(val_str.TrimEnd((char[])null));
+                double val_d = double.Parse(val_str.TrimEnd());
                 Ret = (val_d * 25.4).ToString("0.000");
             }
             catch
