@@ -299,9 +299,9 @@ namespace Rendatix.MtConnect.AdapterControl
             return DCOL_DataCollector.PANAL_Mode.ToString();
         }
 
-        private void FormatWkCounter(int num, out string all, out string target, out string remain)
+        private void FormatWkCounter(int counterIdx, out string all, out string target, out string remain)
         {
-            Common.cCMN_WorkCounter Wk = DCOL_DataCollector.WKCNTR_WorkCounterAllay[num];
+            Common.cCMN_WorkCounter Wk = DCOL_DataCollector.WKCNTR_WorkCounterAllay[counterIdx];
             all = Wk.Current.ToString();
             target = Wk.Finsh.ToString();
             // Remaining is clamped at zero once the current count passes the target. For example,
@@ -316,10 +316,10 @@ namespace Rendatix.MtConnect.AdapterControl
             }
         }
 
-        private string FormatHistry(int num)
+        private string FormatHistry(int histIdx)
         {
             string RetVal;
-            Common.cCMN_MachineStatus hist = DCOL_DataCollector.PRD3_MachineStatusHistAllay[num];
+            Common.cCMN_MachineStatus hist = DCOL_DataCollector.PRD3_MachineStatusHistAllay[histIdx];
             // Disabled history slots are published as an empty string so that they overwrite any
             // older value.
             if (hist.Enable)
@@ -337,10 +337,10 @@ namespace Rendatix.MtConnect.AdapterControl
             return RetVal;
         }
 
-        private string FormatMacro(int num)
+        private string FormatMacro(int macroIdx)
         {
             string RetVal;
-            Common.cCMN_MacroValue mv = DCOL_DataCollector.MCRS_ValuesAllay[num];
+            Common.cCMN_MacroValue mv = DCOL_DataCollector.MCRS_ValuesAllay[macroIdx];
             // A null macro is published as an empty string, which keeps it distinct from zero.
             if (mv.Null)
             {
@@ -353,14 +353,14 @@ namespace Rendatix.MtConnect.AdapterControl
             return RetVal;
         }
 
-        private string FormatPlcMrelay(int num)
+        private string FormatPlcMrelay(int relayNum)
         {
             string RetVal;
             // Each array word holds 16 relays. For example, relay 37 is in word 2 (37 >> 4) at bit
             // 5 (37 & 0xf).
-            int relayIdx = num >> 4;
-            int bit = 1 << (num & 0xf);
-            if ((DCOL_DataCollector.PLC_MrelayArray[relayIdx] & bit) != 0)
+            int wordIdx = relayNum >> 4;
+            int bit = 1 << (relayNum & 0xf);
+            if ((DCOL_DataCollector.PLC_MrelayArray[wordIdx] & bit) != 0)
             {
                 RetVal = "1";
             }
@@ -371,9 +371,9 @@ namespace Rendatix.MtConnect.AdapterControl
             return RetVal;
         }
 
-        private string FormatPlcDregister(int num)
+        private string FormatPlcDregister(int registerNum)
         {
-            return DCOL_DataCollector.PLC_DregisterAllay[num].ToString();
+            return DCOL_DataCollector.PLC_DregisterAllay[registerNum].ToString();
         }
         #endregion // ラッパー
         #endregion // プライベート処理
