@@ -1161,7 +1161,7 @@ namespace Rendatix.BCommLib
             // Number and axis are fixed (set 1, all axes), so the argument checks below can never
             // fail here.
             int number = 1;
-            int axis = -1;
+            int axis = _ALL_AXES;
             Result ret;
             string FileName = string.Empty;
             IODBZOFS IODBZOFS = new IODBZOFS();
@@ -1226,7 +1226,7 @@ namespace Rendatix.BCommLib
             Result ret;
             // Number and axis are fixed the same way as in CncRdzofs2: set 1, all axes.
             int number = 1;
-            int axis = -1;
+            int axis = _ALL_AXES;
             string FileName = string.Empty;
             IODBZOFS IODBZOFS = new IODBZOFS();
             cFILES_POSN FILES_POSN = new cFILES_POSN();
@@ -1401,7 +1401,7 @@ namespace Rendatix.BCommLib
             }
 
             //システム変数(SYSC99)ファイルダウンロード
-            string fn_sysc99 = "SYSC99" + ".TMP";
+            string fn_sysc99 = BCommLib.FN_SYSC99 + BCommLib.FN_EXT;
             FileStream fs = null;
             string fp_sysc99 = Path.Combine(this.WorkingFolder, fn_sysc99);
             try

@@ -41,7 +41,7 @@ namespace Rendatix.MtConnect.FormDialog
             /// <summary>
             ///     ボタンテキスト
             /// </summary>
-            public string[]     BtnText     = new string[4];
+            public string[]     BtnText     = new string[MAX_BUTTON_NUM];
             /// <summary>
             ///     デフォルトボタン番号
             /// </summary>
