@@ -69,16 +69,16 @@ namespace Rendatix.BComm
 
         public override Boolean IsConnected()
         {
-            Boolean flash = false;
+            Boolean connected = false;
 
             try
             {
-                flash=TcpClientSock.Connected;
+                connected=TcpClientSock.Connected;
             }
             catch
             {
             }
-            return flash;
+            return connected;
         }
 
         public override Result Transfer(cBCommProtocolCommand cmd)

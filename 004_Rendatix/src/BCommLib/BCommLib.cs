@@ -1804,9 +1804,9 @@ namespace Rendatix.BCommLib
             // One ReadPlcData transfer is made per address, so a range of n addresses means n
             // round trips. The loop stops at the first transfer failure and returns that result;
             // data already read stays in iodbpmc.data.
-            for (int num = s_number; num <= e_number; num++)
+            for (int number = s_number; number <= e_number; number++)
             {
-                string Signal = PmcRdpmcrngCnvSignalStr(adr_type, num);
+                string Signal = PmcRdpmcrngCnvSignalStr(adr_type, number);
                 MemoryStream TargetStream = new MemoryStream();
                 try
                 {
@@ -1877,9 +1877,9 @@ namespace Rendatix.BCommLib
             }
 
             int pos = 0;
-            for (int num = iodbpmc.datano_s; num <= iodbpmc.datano_e; num++)
+            for (int number = iodbpmc.datano_s; number <= iodbpmc.datano_e; number++)
             {
-                string Signal = PmcRdpmcrngCnvSignalStr(iodbpmc.type_a, num);
+                string Signal = PmcRdpmcrngCnvSignalStr(iodbpmc.type_a, number);
 
                 string Data = string.Empty;
                 switch (type_d)
