@@ -1161,7 +1161,7 @@ namespace Rendatix.BCommLib
             // Number and axis are fixed (set 1, all axes), so the argument checks below can never
             // fail here.
             int number = 1;
-            int axis = -1;
+            int axis = _ALL_AXES;
             Result ret;
             string FileName = string.Empty;
             IODBZOFS IODBZOFS = new IODBZOFS();
@@ -1226,7 +1226,7 @@ namespace Rendatix.BCommLib
             Result ret;
             // Number and axis are fixed the same way as in CncRdzofs2: set 1, all axes.
             int number = 1;
-            int axis = -1;
+            int axis = _ALL_AXES;
             string FileName = string.Empty;
             IODBZOFS IODBZOFS = new IODBZOFS();
             cFILES_POSN FILES_POSN = new cFILES_POSN();
@@ -1401,7 +1401,7 @@ namespace Rendatix.BCommLib
             }
 
             //システム変数(SYSC99)ファイルダウンロード
-            string fn_sysc99 = "SYSC99" + ".TMP";
+            string fn_sysc99 = BCommLib.FN_SYSC99 + BCommLib.FN_EXT;
             FileStream fs = null;
             string fp_sysc99 = Path.Combine(this.WorkingFolder, fn_sysc99);
             try
@@ -1804,9 +1804,9 @@ namespace Rendatix.BCommLib
             // One ReadPlcData transfer is made per address, so a range of n addresses means n
             // round trips. The loop stops at the first transfer failure and returns that result;
             // data already read stays in iodbpmc.data.
-            for (int num = s_number; num <= e_number; num++)
+            for (int number = s_number; number <= e_number; number++)
             {
-                string Signal = PmcRdpmcrngCnvSignalStr(adr_type, num);
+                string Signal = PmcRdpmcrngCnvSignalStr(adr_type, number);
                 MemoryStream TargetStream = new MemoryStream();
                 try
                 {
@@ -1877,9 +1877,9 @@ namespace Rendatix.BCommLib
             }
 
             int pos = 0;
-            for (int num = iodbpmc.datano_s; num <= iodbpmc.datano_e; num++)
+            for (int number = iodbpmc.datano_s; number <= iodbpmc.datano_e; number++)
             {
-                string Signal = PmcRdpmcrngCnvSignalStr(iodbpmc.type_a, num);
+                string Signal = PmcRdpmcrngCnvSignalStr(iodbpmc.type_a, number);
 
                 string Data = string.Empty;
                 switch (type_d)
